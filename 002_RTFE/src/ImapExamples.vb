@@ -299,14 +299,14 @@ Module ImapExamples
             Form1.TextCaricamento.Text = "Importazione fatture..."
             Dim Passaggio As Long = 0
             For Each filepath In files
-                If IO.Path.GetExtension(filepath) = ".zip" Then
-                    Dim tempDir As String = IO.Path.GetTempPath() & "RTFE\"
-                    If IO.Directory.Exists(tempDir) Then
-                        IO.Directory.Delete(tempDir, True)
+                If System.IO.Path.GetExtension(filepath) = ".zip" Then
+                    Dim tempDir As String = System.IO.Path.GetTempPath() & "RTFE\"
+                    If System.IO.Directory.Exists(tempDir) Then
+                        System.IO.Directory.Delete(tempDir, True)
                     End If
 
                     ' Crea la cartella temporanea se non esiste
-                    If Not IO.Directory.Exists(tempDir) Then
+                    If Not System.IO.Directory.Exists(tempDir) Then
                         Directory.CreateDirectory(tempDir)
                     End If
                     ' Estrai lo zip nella cartella temporanea
@@ -315,7 +315,7 @@ Module ImapExamples
                     ' Tratta i singoli files
                     ImportaTuttiFileCartelleAnnidate(tempDir, connessioneDB, percorso, PIVA)
                     ' Rimuovi la cartella temporanea al termine
-                    IO.Directory.Delete(tempDir, True)
+                    System.IO.Directory.Delete(tempDir, True)
 
                 Else
                     If VerificaSoloNomiFileFatture(Path.GetFileName(filepath)) = "FATTURA" Then
@@ -606,18 +606,18 @@ Module ImapExamples
             Dim filename As String = Path.GetFileName(attachment.ContentDisposition.FileName)
             Dim percorsoCompleto As String = ""
             ' Creo la directory temporanea in cui salvare il file allegato
-            Dim percorsoFileAllegato As String = IO.Path.GetTempPath() & "RTFE\"
+            Dim percorsoFileAllegato As String = System.IO.Path.GetTempPath() & "RTFE\"
 
-            If IO.Directory.Exists(percorsoFileAllegato) Then
-                IO.Directory.Delete(percorsoFileAllegato, True)
+            If System.IO.Directory.Exists(percorsoFileAllegato) Then
+                System.IO.Directory.Delete(percorsoFileAllegato, True)
             End If
 
             ' Crea la cartella temporanea se non esiste
-            If Not IO.Directory.Exists(percorsoFileAllegato) Then
+            If Not System.IO.Directory.Exists(percorsoFileAllegato) Then
                 Directory.CreateDirectory(percorsoFileAllegato)
             End If
             percorsoCompleto = percorsoFileAllegato & filename
-            If IO.Path.GetExtension(filename).ToLower() = ".zip" Then
+            If System.IO.Path.GetExtension(filename).ToLower() = ".zip" Then
 
 
                 Using stream As FileStream = System.IO.File.Create(percorsoCompleto)
@@ -634,7 +634,7 @@ Module ImapExamples
                     If VerificaSoloNomiFileFatture(Path.GetFileName(fileEstratto)) = "FATTURA" Then
                         If Not SalvaXML(connessioneDB, fileEstratto, percorso, anno, UID, DataConsegna, piva, Stato) Then
                             ' Rimuovi la cartella temporanea al termine
-                            IO.Directory.Delete(percorsoFileAllegato, True)
+                            System.IO.Directory.Delete(percorsoFileAllegato, True)
                             Return False
                         End If
 
@@ -643,7 +643,7 @@ Module ImapExamples
                 Next
 
                 ' Rimuovi la cartella temporanea al termine
-                IO.Directory.Delete(percorsoFileAllegato, True)
+                System.IO.Directory.Delete(percorsoFileAllegato, True)
             Else ' File singolo
 
                 ' Processa il file singolo (chiamata a una funzione)
@@ -659,13 +659,13 @@ Module ImapExamples
                     Case "FATTURA"
                         If Not SalvaXML(connessioneDB, percorsoCompleto, percorso, anno, UID, DataConsegna, piva, Stato) Then
                             ' Rimuovi la cartella temporanea al termine
-                            IO.Directory.Delete(percorsoFileAllegato, True)
+                            System.IO.Directory.Delete(percorsoFileAllegato, True)
                             Return False
                         End If
                     Case "NOTIFICA"
                         If Not SalvaXML(connessioneDB, percorsoCompleto, percorso, anno, UID, DataConsegna, piva, 200) Then
                             ' Rimuovi la cartella temporanea al termine
-                            IO.Directory.Delete(percorsoFileAllegato, True)
+                            System.IO.Directory.Delete(percorsoFileAllegato, True)
                             Return False
                         End If
 
@@ -673,7 +673,7 @@ Module ImapExamples
 
 
                 ' Rimuovi la cartella temporanea dopo aver processato tutti i file
-                IO.Directory.Delete(percorsoFileAllegato, True)
+                System.IO.Directory.Delete(percorsoFileAllegato, True)
 
             End If
         Next
