@@ -103,7 +103,8 @@ Namespace Global.System.Data.OleDb
             End If
             Dim Comando As SqliteCommand = Connection.Sqlite.CreateCommand()
             Comando.CommandText = JetSql.Traduci(CommandText, Parameters.Count)
-            For Indice As Integer = 0 To Parameters.Count - 1
+            ' Jet ignores the values beyond the markers of the text (a command reused with Parameters left over).
+            For Indice As Integer = 0 To Math.Min(Parameters.Count, Regex.Matches(Comando.CommandText, "@p\d+").Count) - 1
                 Comando.Parameters.AddWithValue("@p" & Indice, ValoreSqlite(Parameters(Indice).Value))
             Next
             Return Comando
@@ -202,7 +203,7 @@ Namespace Global.System.Data.OleDb
                     Posizione += 1
                 End If
             End While
-            If Parametro <> NumeroParametri Then
+            If Parametro > NumeroParametri Then
                 Throw New OleDbException("Nessun valore specificato per alcuni parametri necessari.")
             End If
             Return SpostaTop(Uscita.ToString())

@@ -1,0 +1,115 @@
+' Tests of both programs. Each job runs from the program's own start (its exe, run in a child process of
+' Tests.exe so that a timer can answer its message boxes and press its buttons); the parent prepares the
+' files and stand-ins, then checks what the job left behind. Closing line: "N passed, N failed".
+Module Prove
+    Dim Passati, Falliti As Integer
+    Public ReadOnly Cartella As String = AppDomain.CurrentDomain.BaseDirectory
+    Public ReadOnly Radice As String = Path.GetFullPath(Path.Combine(Cartella, "..", "..", "..", ".."))
+    Public ReadOnly CartellaProve As String = Path.Combine(Path.GetTempPath(), "prove-" & Process.GetCurrentProcess().Id)
+    Public Messaggi As New List(Of String)
+
+    Function Main(args As String()) As Integer
+        If args.Length > 0 AndAlso args(0) = "figlio" Then Return Figlio(args(1), args(2))
+        Directory.CreateDirectory(CartellaProve)
+        For Each Prova As MethodInfo In GetType(Prove).Assembly.GetTypes().SelectMany(Function(T) T.GetMethods()).Where(Function(M) M.Name.StartsWith("Prova" & If(args.Length > 0, args(0), "")))
+            Try
+                Prova.Invoke(Nothing, Nothing)
+            Catch ex As Exception
+                Verifica(Prova.Name, False, ex.ToString())
+            End Try
+        Next
+        Console.WriteLine(Passati & " passed, " & Falliti & " failed")
+        Return If(Falliti = 0, 0, 1)
+    End Function
+
+    Sub Verifica(Nome As String, Esito As Boolean, Optional Dettaglio As String = "")
+        If Esito Then Passati += 1 Else Falliti += 1
+        Console.WriteLine(If(Esito, "PASS ", "FAIL ") & Nome & If(Esito, "", " " & Dettaglio))
+    End Sub
+
+    ' The child: runs the program's exe with its own Main, while a timer answers every message box
+    ' (logging its text) and calls Passo on each tick with the program's open main window.
+    Function Figlio(Programma As String, Caso As String) As Integer
+        Dim Orologio As New Timer With {.Interval = 150}
+        Dim Fatto As New HashSet(Of Form)
+        AddHandler Orologio.Tick,
+            Sub()
+                For Each F As Form In Application.OpenForms.Cast(Of Form).ToList()
+                    If F.GetType().Name = "MessageBoxForm" AndAlso Fatto.Add(F) Then
+                        Dim Testo As String = F.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F)
+                        Messaggi.Add(Testo)
+                        Console.WriteLine("MSG " & Testo.Replace(vbCr, " ").Replace(vbLf, " "))
+                        Dim Pulsanti As Button() = F.GetType().GetField("buttons", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F)
+                        Pulsanti.First(Function(B) B IsNot Nothing AndAlso B.DialogResult <> DialogResult.No).PerformClick()
+                        Return
+                    End If
+                Next
+                For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(A) A.Modal AndAlso A.GetType().Name = "ThreadExceptionDialog").ToList()
+                    Console.WriteLine("ERRORE " & String.Join(" ", F.Controls.Cast(Of Control).Select(Function(C) C.Text)))
+                    F.Close()
+                Next
+                If Application.OpenForms.Cast(Of Form).Any(Function(F) F.Modal) Then Return
+                Dim Finestra As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(F) F.Visible AndAlso F.Name = "Form1")
+                If Finestra IsNot Nothing Then Passo(Caso, Finestra)
+            End Sub
+        Orologio.Start()
+        Return AppDomain.CurrentDomain.ExecuteAssembly(Path.Combine(Cartella, Programma))
+    End Function
+
+    Dim Fase As Integer
+
+    ' One step of a case; Fase counts the steps already taken.
+    Sub Passo(Caso As String, F As Form)
+        Select Case Caso
+            Case "apri"
+                Console.WriteLine("APERTA " & String.Join(",", F.Controls.Cast(Of Control).Select(Function(C) C.Name)))
+                F.Close()
+            Case "avvia"
+                If Fase = 0 Then CType(F.Controls("Avvia"), Button).PerformClick() : Fase = 1
+                If Messaggi.Count > 0 Then F.Close()
+            Case "scarica"
+                If Fase = 0 Then CallByName(F, "Scarica", CallType.Method) : Fase = 1
+            Case "annulla"
+                Dim Barra As ProgressBar = F.Controls("ProgressBar1")
+                If Fase = 0 Then CallByName(F, "Scarica", CallType.Method) : Fase = 1
+                If Fase = 1 AndAlso Barra.Value > 0 Then CType(F.Controls("Annulla"), Button).PerformClick() : Fase = 2
+                If Fase = 2 AndAlso Barra.Value = 0 Then Console.WriteLine("ANNULLATO") : F.Close()
+        End Select
+    End Sub
+
+    ' Runs one case in a child process with the given command line and environment; returns its output.
+    Function Esegui(Programma As String, Caso As String, RigaComando As String, Optional Ambiente As Dictionary(Of String, String) = Nothing, Optional Da As String = Nothing) As String
+        Dim Avvio As New ProcessStartInfo("mono", """" & Path.Combine(If(Da, Cartella), "Tests.exe") & """ figlio " & Programma & " " & Caso & " " & RigaComando) With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = If(Da, Cartella)}
+        Avvio.EnvironmentVariables("MONO_IOMAP") = "all"
+        If Ambiente IsNot Nothing Then
+            For Each Voce In Ambiente
+                Avvio.EnvironmentVariables(Voce.Key) = Voce.Value
+            Next
+        End If
+        Using P As Process = Process.Start(Avvio)
+            Dim Uscita As Task(Of String) = P.StandardOutput.ReadToEndAsync()
+            If Not P.WaitForExit(90000) Then P.Kill()
+            Return Uscita.Result
+        End Using
+    End Function
+
+    ' A SQLite file (the OleDb stand-in's form of an Access file) from a schema of the main code and some rows.
+    Sub CreaDb(File As String, Schema As String, ParamArray Righe As String())
+        Using Conn As New SqliteConnection("Data Source=" & File)
+            Conn.Open()
+            Using Cmd As New SqliteCommand(IO.File.ReadAllText(Path.Combine(Radice, Schema)) & String.Join(";", Righe), Conn)
+                Cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    Function Valore(File As String, Sql As String) As Object
+        Using Conn As New SqliteConnection("Data Source=" & File)
+            Conn.Open()
+            Using Cmd As New SqliteCommand(Sql, Conn)
+                Return Cmd.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+End Module
