@@ -48,8 +48,16 @@ Module Prove
                     Console.WriteLine("ERRORE " & String.Join(" ", F.Controls.Cast(Of Control).Select(Function(C) C.Text)))
                     F.Close()
                 Next
-                If Application.OpenForms.Cast(Of Form).Any(Function(F) F.Modal) Then Return
-                Dim Finestra As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(F) F.Visible AndAlso F.Name = "Form1")
+                ' A file dialog (Mono's FileDialog+DialogForm): the file names of PROVE_FILE, then Open or Save.
+                For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(A) A.GetType().Name = "DialogForm" AndAlso A.Visible).ToList()
+                    Dim Dialogo As Object = F.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).First(Function(C) GetType(CommonDialog).IsAssignableFrom(C.FieldType)).GetValue(F)
+                    Dim Campo = Function(Nome As String) GetType(FileDialog).GetField(Nome, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Dialogo)
+                    CType(Campo("fileNameComboBox"), ComboBox).Text = Environment.GetEnvironmentVariable("PROVE_FILE")
+                    CType(Campo("openSaveButton"), Button).PerformClick()
+                    Return
+                Next
+                If Application.OpenForms.Cast(Of Form).Any(Function(F) F.Modal AndAlso F.Name <> "Form2") Then Return
+                Dim Finestra As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(F) F.Visible AndAlso (F.Name = "Form1" OrElse F.Name = "Form2"))
                 If Finestra IsNot Nothing Then Passo(Caso, Finestra)
             End Sub
         Orologio.Start()
@@ -63,7 +71,30 @@ Module Prove
         Select Case Caso
             Case "apri"
                 Console.WriteLine("APERTA " & String.Join(",", F.Controls.Cast(Of Control).Select(Function(C) C.Name)))
+                If F.Controls.ContainsKey("DataGridView1") Then Console.WriteLine("RIGHE " & CType(F.Controls("DataGridView1"), DataGridView).Rows.Count)
                 F.Close()
+            Case "importa"
+                If Fase = 0 Then Clic(F, "PulsanteImporta") : Fase = 1
+                If Messaggi.Any(Function(M) M.StartsWith("Importazione completata")) Then F.Close()
+            Case "esporta"
+                Dim Griglia As DataGridView = F.Controls("DataGridView1")
+                If Fase = 0 Then Clic(F, "PulsanteEsporta") : Fase = 1
+                If F.Name <> "Form2" Then
+                    If Fase = 4 Then F.Close()
+                ElseIf Fase = 1 Then
+                    Console.WriteLine("MESI " & Griglia.Rows.Count)
+                    Griglia.ClearSelection()
+                    Clic(F, "PulsanteEsporta") : Fase = 2
+                ElseIf Fase = 2 AndAlso Messaggi.Count > 0 Then
+                    For Each Riga As DataGridViewRow In Griglia.Rows
+                        Riga.Selected = True
+                    Next
+                    Clic(F, "PulsanteEsporta") : Fase = 3
+                ElseIf Fase = 3 AndAlso Messaggi.Count > 1 Then
+                    CType(F.Controls("MostraTutte"), CheckBox).Checked = True
+                    Console.WriteLine("TUTTI " & Griglia.Rows.Count)
+                    F.Close() : Fase = 4
+                End If
             Case "avvia"
                 If Fase = 0 Then CType(F.Controls("Avvia"), Button).PerformClick() : Fase = 1
                 If Messaggi.Count > 0 Then F.Close()
@@ -75,6 +106,11 @@ Module Prove
                 If Fase = 1 AndAlso Barra.Value > 0 Then CType(F.Controls("Annulla"), Button).PerformClick() : Fase = 2
                 If Fase = 2 AndAlso Barra.Value = 0 Then Console.WriteLine("ANNULLATO") : F.Close()
         End Select
+    End Sub
+
+    ' Presses a button from the message loop, so that the timer goes on answering the dialogs it opens.
+    Sub Clic(F As Form, Pulsante As String)
+        F.BeginInvoke(New Action(AddressOf CType(F.Controls(Pulsante), Button).PerformClick))
     End Sub
 
     ' Runs one case in a child process with the given command line and environment; returns its output.

@@ -1,0 +1,77 @@
+' RTFE: R1, R4, R5 from its own start, on the database and data folder that tests/app.config names
+' (/tmp/prove-rtfe), with the Windows Explorer stand-in (stubs/Explorer) first on PATH.
+Module ProveRTFE
+    Const Dati As String = "/tmp/prove-rtfe"
+    Const NostraPIVA As String = "01234567890"
+
+    Sub PreparaDati(ParamArray Righe As String())
+        If Directory.Exists(Dati) Then Directory.Delete(Dati, True)
+        Directory.CreateDirectory(Dati)
+        CreaDb(Path.Combine(Dati, "Dati.mdb"), "002_RTFE/src/Schema/Dati.sql", Righe)
+    End Sub
+
+    ' A FatturaPA 1.2 invoice from Cedente to Cessionario.
+    Function Fattura(Cartella As String, Nome As String, Cedente As String, Cessionario As String, Numero As String, Data As String) As String
+        Directory.CreateDirectory(Cartella)
+        Dim Parte = Function(Ruolo As String, Piva As String) "<" & Ruolo & "><DatiAnagrafici><IdFiscaleIVA><IdPaese>IT</IdPaese><IdCodice>" & Piva &
+            "</IdCodice></IdFiscaleIVA><Anagrafica><Denominazione>Ditta " & Piva & "</Denominazione></Anagrafica></DatiAnagrafici><Sede><Indirizzo>Via Roma 1</Indirizzo><CAP>00100</CAP><Comune>Roma</Comune><Provincia>RM</Provincia><Nazione>IT</Nazione></Sede></" & Ruolo & ">"
+        Dim Testo As String = "<?xml version=""1.0"" encoding=""UTF-8""?><p:FatturaElettronica versione=""FPR12"" xmlns:p=""http://ivaservizi.agenziaentrate.gov.it/docs/xsd/fatture/v1.2""><FatturaElettronicaHeader>" &
+            "<DatiTrasmissione><FormatoTrasmissione>FPR12</FormatoTrasmissione></DatiTrasmissione>" & Parte("CedentePrestatore", Cedente) & Parte("CessionarioCommittente", Cessionario) &
+            "</FatturaElettronicaHeader><FatturaElettronicaBody><DatiGenerali><DatiGeneraliDocumento><TipoDocumento>TD01</TipoDocumento><Data>" & Data & "</Data><Numero>" & Numero &
+            "</Numero><ImportoTotaleDocumento>122.00</ImportoTotaleDocumento></DatiGeneraliDocumento></DatiGenerali></FatturaElettronicaBody></p:FatturaElettronica>"
+        File.WriteAllText(Path.Combine(Cartella, Nome), Testo)
+        Return Path.Combine(Cartella, Nome)
+    End Function
+
+    Function RTFE(Caso As String, Optional FileScelti As String = "") As String
+        Return Esegui("RTFE.exe", Caso, "", New Dictionary(Of String, String) From {{"PROVE_FILE", FileScelti}, {"PATH", Cartella & ":" & Environment.GetEnvironmentVariable("PATH")}})
+    End Function
+
+    Sub ProvaR1Avvio()
+        PreparaDati("INSERT INTO EFatt (NumFat, Stato) VALUES ('1', 1)", "INSERT INTO EFatt (NumFat, Stato) VALUES ('2', 100)")
+        Dim Uscita As String = RTFE("apri")
+        Verifica("R1 the main window opens and lists the invoices of EFatt", Uscita.Contains("APERTA") AndAlso Uscita.Contains("RIGHE 2"), Uscita)
+    End Sub
+
+    Sub ProvaR4Importa()
+        PreparaDati()
+        Dim Da As String = Path.Combine(CartellaProve, "importa")
+        Dim Ricevuta As String = Fattura(Da, "IT09876543210_00001.xml", "09876543210", NostraPIVA, "A1", "2026-01-15")
+        Dim Emessa As String = Fattura(Da, "IT01234567890_00002.xml", NostraPIVA, "05555555555", "B2", "2026-02-10")
+        ' A signed invoice (.p7m, CMS with the content inside) and a ZIP with a nested folder.
+        Dim Firmata As String = Fattura(Path.Combine(Da, "p7m"), "IT07777777777_00003.xml", "07777777777", NostraPIVA, "C3", "2026-02-11")
+        Dim Openssl As String = "-c ""cd " & Path.GetDirectoryName(Firmata) & " && openssl req -x509 -newkey rsa:2048 -nodes -subj /CN=Firma -keyout k.pem -out c.pem 2>/dev/null && openssl cms -sign -binary -nodetach -outform DER -in " & Firmata & " -signer c.pem -inkey k.pem -out " & Da & "/IT07777777777_00003.xml.p7m"""
+        Process.Start("bash", Openssl).WaitForExit()
+        Fattura(Path.Combine(Da, "zip", "annidata"), "IT06666666666_00004.xml", "06666666666", NostraPIVA, "D4", "2026-02-12")
+        IO.Compression.ZipFile.CreateFromDirectory(Path.Combine(Da, "zip"), Path.Combine(Da, "fatture.zip"))
+        Dim Scelti As String = String.Join(" ", {Ricevuta, Emessa, Da & "/IT07777777777_00003.xml.p7m", Da & "/fatture.zip"}.Select(Function(F) """" & F & """"))
+        Dim Uscita As String = RTFE("importa", Scelti)
+        Dim Db As String = Path.Combine(Dati, "Dati.mdb")
+        Verifica("R4 the XML, .p7m and .zip invoices are imported into EFatt and the folders",
+                 "" & Valore(Db, "SELECT group_concat(NumFat) FROM (SELECT NumFat FROM EFatt ORDER BY NumFat)") = "A1,B2,C3,D4" AndAlso
+                 File.Exists(Dati & "/FattureElettroniche/2026/Ricevute/IT09876543210_00001.xml") AndAlso File.Exists(Dati & "/FattureElettroniche/2026/Inviate/IT01234567890_00002.xml") AndAlso
+                 Valore(Db, "SELECT count(*) FROM [clienti e fornitori]") = 4, Uscita)
+        Dim Altra As String = Fattura(Da, "IT03333333333_00005.xml", "03333333333", "04444444444", "E5", "2026-02-13")
+        Uscita = RTFE("importa", """" & Altra & """ """ & Ricevuta & """")
+        Verifica("R4 an invoice of another company and one already present each give their message and are not imported",
+                 Uscita.Contains("non è inerente alla Azienda in uso") AndAlso Uscita.Contains("è già presente in archivio") AndAlso Valore(Db, "SELECT count(*) FROM EFatt") = 4, Uscita)
+    End Sub
+
+    Sub ProvaR5Esporta()
+        Dim Da As String = Path.Combine(CartellaProve, "esporta")
+        PreparaDati("INSERT INTO EFatt (NumFat, PercorsoXML, DataFat, Stato, Esportata) VALUES ('A1', '" & Fattura(Da, "IT01234567890_00011.xml", NostraPIVA, "05555555555", "A1", "2026-01-15") & "', '2026-01-15 00:00:00', 100, 0)",
+                    "INSERT INTO EFatt (NumFat, PercorsoXML, DataFat, Stato, Esportata) VALUES ('B2', '" & Fattura(Da, "IT01234567890_00012.xml", NostraPIVA, "05555555555", "B2", "2026-02-15") & "', '2026-02-15 00:00:00', 100, 0)",
+                    "INSERT INTO EFatt (NumFat, PercorsoXML, DataFat, Stato, Esportata) VALUES ('C3', '/nessuno.xml', '2026-03-15 00:00:00', 100, 1)")
+        Dim Zip As String = Path.Combine(Da, "FattureXML.zip")
+        Dim Registro As String = Path.Combine(Cartella, "explorer.log")
+        If File.Exists(Registro) Then File.Delete(Registro)
+        Dim Uscita As String = RTFE("esporta", Zip)
+        Verifica("R5 the months still to export are listed; with Mostra tutte the exported one too", Uscita.Contains("MESI 2") AndAlso Uscita.Contains("TUTTI 3"), Uscita)
+        Verifica("R5 with no row selected the export asks for one", Uscita.Contains("MSG E' necessario selezionare almeno un rigo!"), Uscita)
+        Dim Voci As String() = If(File.Exists(Zip), IO.Compression.ZipFile.OpenRead(Zip).Entries.Select(Function(E) E.FullName).OrderBy(Function(N) N).ToArray(), {})
+        Verifica("R5 the two months go into a ZIP with their XML files and FattureXML.csv, Esportata set",
+                 String.Join(",", Voci) = "FattureXML.csv,IT01234567890_00011.xml,IT01234567890_00012.xml" AndAlso Valore(Path.Combine(Dati, "Dati.mdb"), "SELECT count(*) FROM EFatt WHERE Esportata") = 3, Uscita & String.Join(",", Voci))
+        Threading.Thread.Sleep(1000)
+        Verifica("R5 the folder of the ZIP is opened in Explorer", File.Exists(Registro) AndAlso File.ReadAllText(Registro).Contains(Da), Uscita)
+    End Sub
+End Module
