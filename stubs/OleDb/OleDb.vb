@@ -103,8 +103,7 @@ Namespace Global.System.Data.OleDb
             End If
             Dim Comando As SqliteCommand = Connection.Sqlite.CreateCommand()
             Comando.CommandText = JetSql.Traduci(CommandText, Parameters.Count)
-            ' Jet ignores the values beyond the markers of the text (a command reused with Parameters left over).
-            For Indice As Integer = 0 To Math.Min(Parameters.Count, Regex.Matches(Comando.CommandText, "@p\d+").Count) - 1
+            For Indice As Integer = 0 To Parameters.Count - 1
                 Comando.Parameters.AddWithValue("@p" & Indice, ValoreSqlite(Parameters(Indice).Value))
             Next
             Return Comando
@@ -203,6 +202,7 @@ Namespace Global.System.Data.OleDb
                     Posizione += 1
                 End If
             End While
+            ' Too few values is an error; Jet ignores the values beyond the markers (a command reused with Parameters left over).
             If Parametro > NumeroParametri Then
                 Throw New OleDbException("Nessun valore specificato per alcuni parametri necessari.")
             End If
