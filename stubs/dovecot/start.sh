@@ -8,5 +8,7 @@ echo "fatture:{PLAIN}fatture" > "$DIR/passwd"
 # As root, the logins run as dovenull and the mail belongs to the dovecot user (dovecot refuses uid 0).
 U=$(id -un); L=$U; [ "$(id -u)" = 0 ] && U=dovecot && L=dovenull && chown -R dovecot: "$DIR/mail"
 sed "s|\$DIR|$DIR|g; s|\$UID|$(id -u $U)|; s|\$GID|$(id -g $U)|; s|\$USERNAME|$U|; s|\$LOGINUSER|$L|" "$(dirname "$0")/dovecot.conf" > "$DIR/dovecot.conf"
-certmgr -add -c -m Trust "$DIR/cert.pem" >/dev/null 2>&1 || certmgr -add -c Trust "$DIR/cert.pem" >/dev/null
+# Mono's TLS (btls) reads the machine's CA bundle: add the certificate there and sync Mono's store.
+cp "$DIR/cert.pem" /usr/local/share/ca-certificates/pec-localhost.crt && update-ca-certificates >/dev/null 2>&1
+cert-sync --quiet /etc/ssl/certs/ca-certificates.crt >/dev/null 2>&1
 dovecot -c "$DIR/dovecot.conf"
