@@ -105,6 +105,9 @@ Module Prove
                 If Fase = 0 Then CallByName(F, "Scarica", CallType.Method) : Fase = 1
                 If Fase = 1 AndAlso Barra.Value > 0 Then CType(F.Controls("Annulla"), Button).PerformClick() : Fase = 2
                 If Fase = 2 AndAlso Barra.Value = 0 Then Console.WriteLine("ANNULLATO") : F.Close()
+            Case "quota"
+                If Fase = 1 Then Console.WriteLine("QUOTA " & F.Controls("LabelQuota").Text.Trim()) : F.Close()
+                If Fase = 0 Then Clic(F, "PulsanteQuota") : Fase = 1
         End Select
     End Sub
 

@@ -74,4 +74,10 @@ Module ProveRTFE
         Threading.Thread.Sleep(1000)
         Verifica("R5 the folder of the ZIP is opened in Explorer", File.Exists(Registro) AndAlso File.ReadAllText(Registro).Contains(Da), Uscita)
     End Sub
+
+    Sub ProvaR6Quota()
+        PreparaDati()
+        Dim Uscita As String = RTFE("quota")
+        Verifica("R6 the window shows the mailbox's quota", Text.RegularExpressions.Regex.IsMatch(Uscita, "QUOTA Utilizzati: \d+ su 10240 bytes\."), Uscita)
+    End Sub
 End Module
