@@ -105,6 +105,9 @@ Module Prove
                 If Fase = 0 Then CallByName(F, "Scarica", CallType.Method) : Fase = 1
                 If Fase = 1 AndAlso Barra.Value > 0 Then CType(F.Controls("Annulla"), Button).PerformClick() : Fase = 2
                 If Fase = 2 AndAlso Barra.Value = 0 Then Console.WriteLine("ANNULLATO") : F.Close()
+            Case "ricevute", "inviate"
+                If Fase = 1 Then Console.WriteLine("RIGHE " & CType(F.Controls("DataGridView1"), DataGridView).Rows.Count) : F.Close()
+                If Fase = 0 Then Clic(F, If(Caso = "ricevute", "PulsanteRicevute", "PulsanteInviate")) : Fase = 1
             Case "quota"
                 If Fase = 1 Then Console.WriteLine("QUOTA " & F.Controls("LabelQuota").Text.Trim()) : F.Close()
                 If Fase = 0 Then Clic(F, "PulsanteQuota") : Fase = 1

@@ -80,4 +80,74 @@ Module ProveRTFE
         Dim Uscita As String = RTFE("quota")
         Verifica("R6 the window shows the mailbox's quota", Text.RegularExpressions.Regex.IsMatch(Uscita, "QUOTA Utilizzati: \d+ su 10240 bytes\."), Uscita)
     End Sub
+
+    ' Empties a folder of the PEC mailbox (stubs/dovecot: the Inbox, or Sent) and appends the given mails to it.
+    Sub Casella(Inviate As Boolean, ParamArray Posta As MimeMessage())
+        Using Client As New MailKit.Net.Imap.ImapClient()
+            Client.Connect("localhost", 9993, MailKit.Security.SecureSocketOptions.SslOnConnect)
+            Client.Authenticate("fatture", "fatture")
+            Dim Cartella As IMailFolder = If(Inviate, Client.GetFolder(SpecialFolder.Sent), Client.Inbox)
+            Cartella.Open(FolderAccess.ReadWrite)
+            If Cartella.Count > 0 Then Cartella.AddFlags(UniqueIdRange.All, MessageFlags.Deleted, True) : Cartella.Expunge()
+            For Each Messaggio In Posta
+                Cartella.Append(Messaggio)
+            Next
+            Client.Disconnect(True)
+        End Using
+    End Sub
+
+    ' A mail with one file attached; a PEC from the SDI carries that mail as its postacert.eml.
+    Function Mail(Da As String, A As String, Allegato As String, Optional Pec As Boolean = False) As MimeMessage
+        Dim Corpo As New BodyBuilder With {.TextBody = Path.GetFileName(Allegato)}
+        Corpo.Attachments.Add(Allegato)
+        Dim Messaggio As New MimeMessage()
+        Messaggio.From.Add(MailboxAddress.Parse(Da))
+        Messaggio.To.Add(MailboxAddress.Parse(A))
+        Messaggio.Subject = Path.GetFileName(Allegato)
+        Messaggio.Body = Corpo.ToMessageBody()
+        If Not Pec Then Return Messaggio
+        Dim Busta As New BodyBuilder With {.TextBody = "Messaggio di posta certificata"}
+        Busta.Attachments.Add(New MessagePart With {.Message = Messaggio, .ContentDisposition = New ContentDisposition(ContentDisposition.Attachment) With {.FileName = "postacert.eml"}})
+        Dim Certificata As New MimeMessage()
+        Certificata.From.Add(MailboxAddress.Parse("posta-certificata@pec.fatturapa.it"))
+        Certificata.To.Add(MailboxAddress.Parse("fatture@localhost"))
+        Certificata.Subject = "POSTA CERTIFICATA: " & Messaggio.Subject
+        Certificata.Body = Busta.ToMessageBody()
+        Return Certificata
+    End Function
+
+    ' An SDI notification (RC, NS or MC) about one of our sent invoices.
+    Function Notifica(Cartella As String, Tipo As String, Fattura As String) As String
+        Dim Nome As String = Path.Combine(Cartella, Path.GetFileNameWithoutExtension(Fattura) & "_" & Tipo & "_001.xml")
+        File.WriteAllText(Nome, "<?xml version=""1.0"" encoding=""UTF-8""?><Notifica><IdentificativoSdI>1</IdentificativoSdI><NomeFile>" & Fattura & "</NomeFile></Notifica>")
+        Return Nome
+    End Function
+
+    Sub ProvaR2Ricevute()
+        Dim Da As String = Path.Combine(CartellaProve, "ricevute")
+        Dim Anno As String = Date.Now.Year
+        PreparaDati("INSERT INTO EFatt (UIDPec, NumFat, PercorsoXML, DataConsegna, Stato) VALUES (1, 'A1', '/x/IT01234567890_00011.xml', '2026-01-10 00:00:00', 100)",
+                    "INSERT INTO EFatt (UIDPec, NumFat, PercorsoXML, DataConsegna, Stato) VALUES (2, 'B2', '/x/IT01234567890_00012.xml', '2026-01-10 00:00:00', 100)",
+                    "INSERT INTO EFatt (UIDPec, NumFat, PercorsoXML, DataConsegna, Stato) VALUES (3, 'C3', '/x/IT01234567890_00013.xml', '2026-01-10 00:00:00', 100)")
+        Dim Firmata As String = Fattura(Path.Combine(Da, "p7m"), "IT06666666666_00002.xml", "06666666666", NostraPIVA, "F2", "2026-02-11")
+        Process.Start("bash", "-c ""cd " & Path.GetDirectoryName(Firmata) & " && openssl req -x509 -newkey rsa:2048 -nodes -subj /CN=Firma -keyout k.pem -out c.pem 2>/dev/null && openssl cms -sign -binary -nodetach -outform DER -in " & Firmata & " -signer c.pem -inkey k.pem -out " & Da & "/IT06666666666_00002.xml.p7m""").WaitForExit()
+        Dim Sdi = Function(File As String) Mail("sdi01@pec.fatturapa.it", "fatture@localhost", File, True)
+        Casella(False, Sdi(Notifica(Da, "RC", "IT01234567890_00011.xml")), Sdi(Notifica(Da, "NS", "IT01234567890_00012.xml")), Sdi(Notifica(Da, "MC", "IT01234567890_00013.xml")),
+                Mail("altri@localhost", "fatture@localhost", Fattura(Da, "IT03333333333_00009.xml", "03333333333", NostraPIVA, "X9", "2026-02-01")),
+                Sdi(Fattura(Da, "IT05555555555_00001.xml", "05555555555", NostraPIVA, "F1", "2026-02-10")), Sdi(Da & "/IT06666666666_00002.xml.p7m"))
+        Dim Db As String = Path.Combine(Dati, "Dati.mdb")
+        Dim Uscita As String = RTFE("ricevute")
+        Dim Righe As String = "" & Valore(Db, "SELECT group_concat(NumFat || ':' || Stato) FROM (SELECT NumFat, Stato FROM EFatt ORDER BY NumFat)")
+        Verifica("R2 the two invoices from the SDI are saved with their supplier (Stato 1) and the grid shows them",
+                 Righe.Contains("F1:1,F2:1") AndAlso Uscita.Contains("RIGHE 5") AndAlso Valore(Db, "SELECT count(*) FROM [clienti e fornitori]") = 2 AndAlso
+                 File.Exists(Dati & "/FattureElettroniche/" & Anno & "/Ricevute/IT05555555555_00001.xml") AndAlso File.Exists(Dati & "/FattureElettroniche/" & Anno & "/Ricevute/IT06666666666_00002.xml.p7m"), Righe & Uscita)
+        Verifica("R2 the RC, NS and MC notifications set their invoices to 102, 110 and 120", Righe = "A1:102,B2:110,C3:120,F1:1,F2:1", Righe)
+        Uscita = RTFE("ricevute")
+        Verifica("R2 a second run fetches nothing new", Uscita.Contains("RIGHE 5") AndAlso Valore(Db, "SELECT count(*) FROM EFatt") = 5, Uscita)
+        ' dovecot looks at its passwd file at most once a second.
+        File.WriteAllText("/tmp/dovecot/passwd", "fatture:{PLAIN}un'altra") : Threading.Thread.Sleep(1100)
+        Uscita = RTFE("ricevute")
+        File.WriteAllText("/tmp/dovecot/passwd", "fatture:{PLAIN}fatture") : Threading.Thread.Sleep(1100)
+        Verifica("R2 a wrong password gives the PEC error", Uscita.Contains("MSG Errore PEC: "), Uscita)
+    End Sub
 End Module

@@ -101,7 +101,7 @@ Module ImapExamples
             End If
 
             If Not ControllaCorretezza Then
-                SQLstring = "SELECT UIDPec FROM EFatt WHERE (Stato < 3 AND DataConsegna > #" & DataUltima.AddDays(-1) & "#) ORDER BY DataConsegna DESC, UIDPec DESC;"
+                SQLstring = "SELECT UIDPec FROM EFatt WHERE (Stato < 3 AND DataConsegna > #" & If(DataUltima = Date.MinValue, DataUltima, DataUltima.AddDays(-1)) & "#) ORDER BY DataConsegna DESC, UIDPec DESC;"
                 Comando = New OleDbCommand(SQLstring, connessioneDB)
                 da = New OleDbDataAdapter(Comando)
                 da.Fill(ds, "ListaRicevuteCorrect")
