@@ -150,4 +150,17 @@ Module ProveRTFE
         File.WriteAllText("/tmp/dovecot/passwd", "fatture:{PLAIN}fatture") : Threading.Thread.Sleep(1100)
         Verifica("R2 a wrong password gives the PEC error", Uscita.Contains("MSG Errore PEC: "), Uscita)
     End Sub
+
+    Sub ProvaR3Inviate()
+        Dim Da As String = Path.Combine(CartellaProve, "inviate")
+        Dim Inviate As String = Dati & "/FattureElettroniche/" & Date.Now.Year & "/Inviate/"
+        PreparaDati()
+        Dim Sdi = Function(Nome As String, Numero As String) Mail("fatture@localhost", "sdi01@pec.fatturapa.it", Fattura(Da, Nome, NostraPIVA, "05555555555", Numero, "2026-03-01"))
+        Casella(True, Sdi("IT01234567890_00021.xml", "S1"), Sdi("IT01234567890_00022.xml", "S2"),
+                Mail("fatture@localhost", "altri@localhost", Fattura(Da, "IT01234567890_00023.xml", NostraPIVA, "05555555555", "S3", "2026-03-01")))
+        Dim Uscita As String = RTFE("inviate")
+        Dim Righe As String = "" & Valore(Path.Combine(Dati, "Dati.mdb"), "SELECT group_concat(NumFat || ':' || Stato) FROM (SELECT NumFat, Stato FROM EFatt ORDER BY NumFat)")
+        Verifica("R3 the invoices sent to the SDI are saved under Inviate with Stato 100 and the grid shows them",
+                 Righe = "S1:100,S2:100" AndAlso Uscita.Contains("RIGHE 2") AndAlso File.Exists(Inviate & "IT01234567890_00021.xml") AndAlso File.Exists(Inviate & "IT01234567890_00022.xml"), Righe & Uscita)
+    End Sub
 End Module
