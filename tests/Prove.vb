@@ -108,6 +108,21 @@ Module Prove
             Case "ricevute", "inviate"
                 If Fase = 1 Then Console.WriteLine("RIGHE " & CType(F.Controls("DataGridView1"), DataGridView).Rows.Count) : F.Close()
                 If Fase = 0 Then Clic(F, If(Caso = "ricevute", "PulsanteRicevute", "PulsanteInviate")) : Fase = 1
+            Case "metodi"
+                ' The IMAP examples of ImapExamples, which no button calls: each download's .eml files are listed, then removed.
+                Dim Esempi As Type = F.GetType().Assembly.GetType("RTFE.ImapExamples")
+                For Each Metodo In {"ShowNamespacesByUniqueId", "DownloadMessagesByUniqueId", "DownloadMessagesStreamsByUniqueId", "DownloadMessageByIndex", "DownloadMessagesStreamsByIndex"}
+                    Esempi.GetMethod(Metodo).Invoke(Nothing, Nothing)
+                    Console.WriteLine(Metodo & " " & String.Join(",", Directory.GetFiles(".", "*.eml").Select(AddressOf Path.GetFileName).OrderBy(Function(N) N)))
+                    Array.ForEach(Directory.GetFiles(".", "*.eml"), AddressOf File.Delete)
+                Next
+                Try
+                    Esempi.GetMethod("PrintSslConnectionInfo").Invoke(Nothing, {"localhost", 9143})
+                Catch ex As TargetInvocationException
+                    ' Mono's SslStream (btls) leaves the hash unnamed, and its HashStrength throws.
+                    Console.WriteLine("ERRORE " & ex.InnerException.Message)
+                End Try
+                F.Close()
             Case "quota"
                 If Fase = 1 Then Console.WriteLine("QUOTA " & F.Controls("LabelQuota").Text.Trim()) : F.Close()
                 If Fase = 0 Then Clic(F, "PulsanteQuota") : Fase = 1

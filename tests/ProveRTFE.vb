@@ -163,4 +163,16 @@ Module ProveRTFE
         Verifica("R3 the invoices sent to the SDI are saved under Inviate with Stato 100 and the grid shows them",
                  Righe = "S1:100,S2:100" AndAlso Uscita.Contains("RIGHE 2") AndAlso File.Exists(Inviate & "IT01234567890_00021.xml") AndAlso File.Exists(Inviate & "IT01234567890_00022.xml"), Righe & Uscita)
     End Sub
+
+    Sub ProvaR7Esempi()
+        Dim Da As String = Path.Combine(CartellaProve, "esempi")
+        PreparaDati()
+        Casella(False, Mail("altri@localhost", "fatture@localhost", Fattura(Da, "IT03333333333_00031.xml", "03333333333", NostraPIVA, "E1", "2026-03-01")),
+                Mail("altri@localhost", "fatture@localhost", Fattura(Da, "IT03333333333_00032.xml", "03333333333", NostraPIVA, "E2", "2026-03-02")))
+        Dim Uscita As String = RTFE("metodi")
+        Verifica("R7 the IMAP examples list the namespaces and folders, save the Inbox's messages by UID and by index, and print the TLS options",
+                 Uscita.Contains("Personal namespaces:") AndAlso Uscita.Contains("* Sent") AndAlso
+                 Text.RegularExpressions.Regex.Matches(Uscita, "ByUniqueId \d+\.eml,\d+\.eml").Count = 2 AndAlso Text.RegularExpressions.Regex.Matches(Uscita, "ByIndex 0\.eml,1\.eml").Count = 2 AndAlso
+                 Uscita.Contains("Negotiated the following SSL options with localhost:") AndAlso Uscita.Contains("Protocol Version: Tls") AndAlso Uscita.Contains("Hash Algorithm: "), Uscita)
+    End Sub
 End Module
