@@ -1,5 +1,5 @@
-' RTFE: R1, R4, R5 from its own start, on the database and data folder that tests/app.config names
-' (/tmp/prove-rtfe), with the Windows Explorer stand-in (stubs/Explorer) first on PATH.
+' RTFE: R1-R7 from its own start, on the database and data folder that tests/app.config names
+' (/tmp/prove-rtfe), with the Windows Explorer stand-in (stubs/Explorer) first on PATH and the PEC mailbox of stubs/dovecot.
 Module ProveRTFE
     Const Dati As String = "/tmp/prove-rtfe"
     Const NostraPIVA As String = "01234567890"
