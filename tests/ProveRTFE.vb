@@ -23,6 +23,16 @@ Module ProveRTFE
         Return Path.Combine(Cartella, Nome)
     End Function
 
+    ' Signs an invoice into a .p7m (CMS with the content inside), with a certificate made in the invoice's folder.
+    Sub Firma(Xml As String, P7m As String)
+        Process.Start("bash", "-c ""cd " & Path.GetDirectoryName(Xml) & " && openssl req -x509 -newkey rsa:2048 -nodes -subj /CN=Firma -keyout k.pem -out c.pem 2>/dev/null && openssl cms -sign -binary -nodetach -outform DER -in " & Xml & " -signer c.pem -inkey k.pem -out " & P7m & """").WaitForExit()
+    End Sub
+
+    ' Number:Stato of every EFatt row, by number.
+    Function Stati() As String
+        Return "" & Valore(Path.Combine(Dati, "Dati.mdb"), "SELECT group_concat(NumFat || ':' || Stato) FROM (SELECT NumFat, Stato FROM EFatt ORDER BY NumFat)")
+    End Function
+
     Function RTFE(Caso As String, Optional FileScelti As String = "") As String
         Return Esegui("RTFE.exe", Caso, "", New Dictionary(Of String, String) From {{"PROVE_FILE", FileScelti}, {"PATH", Cartella & ":" & Environment.GetEnvironmentVariable("PATH")}})
     End Function
@@ -40,8 +50,7 @@ Module ProveRTFE
         Dim Emessa As String = Fattura(Da, "IT01234567890_00002.xml", NostraPIVA, "05555555555", "B2", "2026-02-10")
         ' A signed invoice (.p7m, CMS with the content inside) and a ZIP with a nested folder.
         Dim Firmata As String = Fattura(Path.Combine(Da, "p7m"), "IT07777777777_00003.xml", "07777777777", NostraPIVA, "C3", "2026-02-11")
-        Dim Openssl As String = "-c ""cd " & Path.GetDirectoryName(Firmata) & " && openssl req -x509 -newkey rsa:2048 -nodes -subj /CN=Firma -keyout k.pem -out c.pem 2>/dev/null && openssl cms -sign -binary -nodetach -outform DER -in " & Firmata & " -signer c.pem -inkey k.pem -out " & Da & "/IT07777777777_00003.xml.p7m"""
-        Process.Start("bash", Openssl).WaitForExit()
+        Firma(Firmata, Da & "/IT07777777777_00003.xml.p7m")
         Fattura(Path.Combine(Da, "zip", "annidata"), "IT06666666666_00004.xml", "06666666666", NostraPIVA, "D4", "2026-02-12")
         IO.Compression.ZipFile.CreateFromDirectory(Path.Combine(Da, "zip"), Path.Combine(Da, "fatture.zip"))
         Dim Scelti As String = String.Join(" ", {Ricevuta, Emessa, Da & "/IT07777777777_00003.xml.p7m", Da & "/fatture.zip"}.Select(Function(F) """" & F & """"))
@@ -130,14 +139,14 @@ Module ProveRTFE
                     "INSERT INTO EFatt (UIDPec, NumFat, PercorsoXML, DataConsegna, Stato) VALUES (2, 'B2', '/x/IT01234567890_00012.xml', '2026-01-10 00:00:00', 100)",
                     "INSERT INTO EFatt (UIDPec, NumFat, PercorsoXML, DataConsegna, Stato) VALUES (3, 'C3', '/x/IT01234567890_00013.xml', '2026-01-10 00:00:00', 100)")
         Dim Firmata As String = Fattura(Path.Combine(Da, "p7m"), "IT06666666666_00002.xml", "06666666666", NostraPIVA, "F2", "2026-02-11")
-        Process.Start("bash", "-c ""cd " & Path.GetDirectoryName(Firmata) & " && openssl req -x509 -newkey rsa:2048 -nodes -subj /CN=Firma -keyout k.pem -out c.pem 2>/dev/null && openssl cms -sign -binary -nodetach -outform DER -in " & Firmata & " -signer c.pem -inkey k.pem -out " & Da & "/IT06666666666_00002.xml.p7m""").WaitForExit()
+        Firma(Firmata, Da & "/IT06666666666_00002.xml.p7m")
         Dim Sdi = Function(File As String) Mail("sdi01@pec.fatturapa.it", "fatture@localhost", File, True)
         Casella(False, Sdi(Notifica(Da, "RC", "IT01234567890_00011.xml")), Sdi(Notifica(Da, "NS", "IT01234567890_00012.xml")), Sdi(Notifica(Da, "MC", "IT01234567890_00013.xml")),
                 Mail("altri@localhost", "fatture@localhost", Fattura(Da, "IT03333333333_00009.xml", "03333333333", NostraPIVA, "X9", "2026-02-01")),
                 Sdi(Fattura(Da, "IT05555555555_00001.xml", "05555555555", NostraPIVA, "F1", "2026-02-10")), Sdi(Da & "/IT06666666666_00002.xml.p7m"))
         Dim Db As String = Path.Combine(Dati, "Dati.mdb")
         Dim Uscita As String = RTFE("ricevute")
-        Dim Righe As String = "" & Valore(Db, "SELECT group_concat(NumFat || ':' || Stato) FROM (SELECT NumFat, Stato FROM EFatt ORDER BY NumFat)")
+        Dim Righe As String = Stati()
         Verifica("R2 the two invoices from the SDI are saved with their supplier (Stato 1) and the grid shows them",
                  Righe.Contains("F1:1,F2:1") AndAlso Uscita.Contains("RIGHE 5") AndAlso Valore(Db, "SELECT count(*) FROM [clienti e fornitori]") = 2 AndAlso
                  File.Exists(Dati & "/FattureElettroniche/" & Anno & "/Ricevute/IT05555555555_00001.xml") AndAlso File.Exists(Dati & "/FattureElettroniche/" & Anno & "/Ricevute/IT06666666666_00002.xml.p7m"), Righe & Uscita)
@@ -159,7 +168,7 @@ Module ProveRTFE
         Casella(True, Sdi("IT01234567890_00021.xml", "S1"), Sdi("IT01234567890_00022.xml", "S2"),
                 Mail("fatture@localhost", "altri@localhost", Fattura(Da, "IT01234567890_00023.xml", NostraPIVA, "05555555555", "S3", "2026-03-01")))
         Dim Uscita As String = RTFE("inviate")
-        Dim Righe As String = "" & Valore(Path.Combine(Dati, "Dati.mdb"), "SELECT group_concat(NumFat || ':' || Stato) FROM (SELECT NumFat, Stato FROM EFatt ORDER BY NumFat)")
+        Dim Righe As String = Stati()
         Verifica("R3 the invoices sent to the SDI are saved under Inviate with Stato 100 and the grid shows them",
                  Righe = "S1:100,S2:100" AndAlso Uscita.Contains("RIGHE 2") AndAlso File.Exists(Inviate & "IT01234567890_00021.xml") AndAlso File.Exists(Inviate & "IT01234567890_00022.xml"), Righe & Uscita)
     End Sub
