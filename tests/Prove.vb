@@ -34,6 +34,10 @@ Module Prove
         Dim Fatto As New HashSet(Of Form)
         AddHandler Orologio.Tick,
             Sub()
+                ' Mono drops the quit that closing the main window posts when it comes inside Application.DoEvents
+                ' (LiveUpdate's progress handler), and posts any later one to the closed window; .NET posts it
+                ' again. With no window left, the program has ended.
+                If Application.OpenForms.Count = 0 Then Environment.Exit(0)
                 For Each F As Form In Application.OpenForms.Cast(Of Form).ToList()
                     If F.GetType().Name = "MessageBoxForm" AndAlso Fatto.Add(F) Then
                         Dim Testo As String = F.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F)
@@ -43,10 +47,6 @@ Module Prove
                         Pulsanti.First(Function(B) B IsNot Nothing AndAlso B.DialogResult <> DialogResult.No).PerformClick()
                         Return
                     End If
-                Next
-                For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(A) A.Modal AndAlso A.GetType().Name = "ThreadExceptionDialog").ToList()
-                    Console.WriteLine("ERRORE " & String.Join(" ", F.Controls.Cast(Of Control).Select(Function(C) C.Text)))
-                    F.Close()
                 Next
                 ' A file dialog (Mono's FileDialog+DialogForm): the file names of PROVE_FILE, then Open or Save.
                 For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(A) A.GetType().Name = "DialogForm" AndAlso A.Visible).ToList()
@@ -60,6 +60,11 @@ Module Prove
                 Dim Finestra As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(F) F.Visible AndAlso (F.Name = "Form1" OrElse F.Name = "Form2"))
                 If Finestra IsNot Nothing Then Passo(Caso, Finestra)
             End Sub
+        ' An exception the program leaves unhandled on its window's thread: logged, then the program ends, as Mono's own handling does.
+        AddHandler Application.ThreadException, Sub(Origine, E)
+                                                    Console.WriteLine("ERRORE " & E.Exception.ToString())
+                                                    Application.Exit()
+                                                End Sub
         Orologio.Start()
         Return AppDomain.CurrentDomain.ExecuteAssembly(Path.Combine(Cartella, Programma))
     End Function
@@ -100,6 +105,8 @@ Module Prove
                 If Messaggi.Count > 0 Then F.Close()
             Case "scarica"
                 If Fase = 0 Then CallByName(F, "Scarica", CallType.Method) : Fase = 1
+                ' An older release is refused and the window stays open: the user closes it.
+                If Messaggi.Any(Function(M) M.Contains("versione meno recente")) Then F.Close()
             Case "annulla"
                 Dim Barra As ProgressBar = F.Controls("ProgressBar1")
                 If Fase = 0 Then CallByName(F, "Scarica", CallType.Method) : Fase = 1
@@ -120,7 +127,7 @@ Module Prove
                     Esempi.GetMethod("PrintSslConnectionInfo").Invoke(Nothing, {"localhost", 9143})
                 Catch ex As TargetInvocationException
                     ' Mono's SslStream (btls) leaves the hash unnamed, and its HashStrength throws.
-                    Console.WriteLine("ERRORE " & ex.InnerException.Message)
+                    Console.WriteLine("LIMITE TLS " & ex.InnerException.Message)
                 End Try
                 F.Close()
             Case "quota"
@@ -129,9 +136,16 @@ Module Prove
         End Select
     End Sub
 
-    ' Presses a button from the message loop, so that the timer goes on answering the dialogs it opens.
+    ' Presses a button from the message loop, so that the timer goes on answering the dialogs it opens. Mono keeps
+    ' the exception of a BeginInvoke for EndInvoke: it goes to Application.ThreadException, as a real click's does.
     Sub Clic(F As Form, Pulsante As String)
-        F.BeginInvoke(New Action(AddressOf CType(F.Controls(Pulsante), Button).PerformClick))
+        F.BeginInvoke(New Action(Sub()
+                                     Try
+                                         CType(F.Controls(Pulsante), Button).PerformClick()
+                                     Catch ex As Exception
+                                         Application.OnThreadException(ex)
+                                     End Try
+                                 End Sub))
     End Sub
 
     ' Runs one case in a child process with the given command line and environment; returns its output.
@@ -146,7 +160,10 @@ Module Prove
         End If
         Using P As Process = Process.Start(Avvio)
             Dim Uscita As Task(Of String) = P.StandardOutput.ReadToEndAsync()
-            If Not P.WaitForExit(90000) Then P.Kill()
+            Dim Finito As Boolean = P.WaitForExit(90000)
+            If Not Finito Then P.Kill()
+            ' A child that hit an unhandled exception (its ERRORE line) or ran to the time limit fails its case.
+            If Not Finito OrElse Uscita.Result.Contains("ERRORE ") Then Throw New Exception(If(Finito, "", "time limit: ") & Uscita.Result)
             Return Uscita.Result
         End Using
     End Function

@@ -56,8 +56,8 @@ Module ProveRTFE
         Dim Scelti As String = String.Join(" ", {Ricevuta, Emessa, Da & "/IT07777777777_00003.xml.p7m", Da & "/fatture.zip"}.Select(Function(F) """" & F & """"))
         Dim Uscita As String = RTFE("importa", Scelti)
         Dim Db As String = Path.Combine(Dati, "Dati.mdb")
-        Verifica("R4 the XML, .p7m and .zip invoices are imported into EFatt and the folders",
-                 "" & Valore(Db, "SELECT group_concat(NumFat) FROM (SELECT NumFat FROM EFatt ORDER BY NumFat)") = "A1,B2,C3,D4" AndAlso
+        Verifica("R4 the XML, .p7m and .zip invoices chosen together are imported into EFatt and the folders, and the import completes",
+                 Uscita.Contains("MSG Importazione completata con successo.") AndAlso "" & Valore(Db, "SELECT group_concat(NumFat) FROM (SELECT NumFat FROM EFatt ORDER BY NumFat)") = "A1,B2,C3,D4" AndAlso
                  File.Exists(Dati & "/FattureElettroniche/2026/Ricevute/IT09876543210_00001.xml") AndAlso File.Exists(Dati & "/FattureElettroniche/2026/Inviate/IT01234567890_00002.xml") AndAlso
                  Valore(Db, "SELECT count(*) FROM [clienti e fornitori]") = 4, Uscita)
         Dim Altra As String = Fattura(Da, "IT03333333333_00005.xml", "03333333333", "04444444444", "E5", "2026-02-13")

@@ -314,6 +314,7 @@ Module ImapExamples
 
                     ' Tratta i singoli files
                     ImportaTuttiFileCartelleAnnidate(tempDir, connessioneDB, percorso, PIVA)
+                    Form1.ProgressBar1.Maximum = files.Length
                     ' Rimuovi la cartella temporanea al termine
                     System.IO.Directory.Delete(tempDir, True)
 
