@@ -151,7 +151,7 @@ Module Prove
     ' Runs one case in a child process with the given command line and environment; returns its output.
     Function Esegui(Programma As String, Caso As String, RigaComando As String, Optional Ambiente As Dictionary(Of String, String) = Nothing, Optional Da As String = Nothing) As String
         Dim Avvio As New ProcessStartInfo("mono", """" & Path.Combine(If(Da, Cartella), "Tests.exe") & """ figlio " & Programma & " " & Caso & " " & RigaComando) With {
-            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = If(Da, Cartella)}
+            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = If(Da, CartellaProve)}
         Avvio.EnvironmentVariables("MONO_IOMAP") = "all"
         If Ambiente IsNot Nothing Then
             For Each Voce In Ambiente

@@ -1,5 +1,5 @@
 ' RTFE: R1-R7 from its own start, on the database and data folder that tests/app.config names
-' (/tmp/prove-rtfe), with the Windows Explorer stand-in (stubs/Explorer) first on PATH and the PEC mailbox of stubs/dovecot.
+' (/tmp/prove-rtfe), with the Windows Explorer stand-in (stubs/Explorer) first on PATH, as the README starts it, and the PEC mailbox of stubs/dovecot.
 Module ProveRTFE
     Const Dati As String = "/tmp/prove-rtfe"
     Const NostraPIVA As String = "01234567890"
@@ -34,7 +34,7 @@ Module ProveRTFE
     End Function
 
     Function RTFE(Caso As String, Optional FileScelti As String = "") As String
-        Return Esegui("RTFE.exe", Caso, "", New Dictionary(Of String, String) From {{"PROVE_FILE", FileScelti}, {"PATH", Cartella & ":" & Environment.GetEnvironmentVariable("PATH")}})
+        Return Esegui("RTFE.exe", Caso, "", New Dictionary(Of String, String) From {{"PROVE_FILE", FileScelti}, {"PATH", Path.Combine(Radice, "stubs", "Explorer") & ":" & Environment.GetEnvironmentVariable("PATH")}})
     End Function
 
     Sub ProvaR1Avvio()
@@ -72,7 +72,7 @@ Module ProveRTFE
                     "INSERT INTO EFatt (NumFat, PercorsoXML, DataFat, Stato, Esportata) VALUES ('B2', '" & Fattura(Da, "IT01234567890_00012.xml", NostraPIVA, "05555555555", "B2", "2026-02-15") & "', '2026-02-15 00:00:00', 100, 0)",
                     "INSERT INTO EFatt (NumFat, PercorsoXML, DataFat, Stato, Esportata) VALUES ('C3', '/nessuno.xml', '2026-03-15 00:00:00', 100, 1)")
         Dim Zip As String = Path.Combine(Da, "FattureXML.zip")
-        Dim Registro As String = Path.Combine(Cartella, "explorer.log")
+        Dim Registro As String = Path.Combine(Radice, "stubs", "Explorer", "bin", "Debug", "net48", "explorer.log")
         If File.Exists(Registro) Then File.Delete(Registro)
         Dim Uscita As String = RTFE("esporta", Zip)
         Verifica("R5 the months still to export are listed; with Mostra tutte the exported one too", Uscita.Contains("MESI 2") AndAlso Uscita.Contains("TUTTI 3"), Uscita)
