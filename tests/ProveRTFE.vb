@@ -155,8 +155,12 @@ Module ProveRTFE
         Verifica("R2 a second run fetches nothing new", Uscita.Contains("RIGHE 5") AndAlso Valore(Db, "SELECT count(*) FROM EFatt") = 5, Uscita)
         ' dovecot looks at its passwd file at most once a second.
         File.WriteAllText("/tmp/dovecot/passwd", "fatture:{PLAIN}un'altra") : Threading.Thread.Sleep(1100)
-        Uscita = RTFE("ricevute")
-        File.WriteAllText("/tmp/dovecot/passwd", "fatture:{PLAIN}fatture") : Threading.Thread.Sleep(1100)
+        Try
+            Uscita = RTFE("ricevute")
+        Finally
+            ' Esegui throws for a failed child: the mailbox gets its password back for the other cases all the same.
+            File.WriteAllText("/tmp/dovecot/passwd", "fatture:{PLAIN}fatture") : Threading.Thread.Sleep(1100)
+        End Try
         Verifica("R2 a wrong password gives the PEC error", Uscita.Contains("MSG Errore PEC: "), Uscita)
     End Sub
 
