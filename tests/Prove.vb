@@ -105,8 +105,8 @@ Module Prove
                 If Messaggi.Count > 0 Then F.Close()
             Case "scarica"
                 If Fase = 0 Then CallByName(F, "Scarica", CallType.Method) : Fase = 1
-                ' An older release is refused and the window stays open: the user closes it.
-                If Messaggi.Any(Function(M) M.Contains("versione meno recente")) Then F.Close()
+                ' An older release is refused, or the download fails, and the window stays open: the user closes it.
+                If Messaggi.Any(Function(M) M.Contains("versione meno recente") OrElse M.StartsWith("Errore")) Then F.Close()
             Case "annulla"
                 Dim Barra As ProgressBar = F.Controls("ProgressBar1")
                 If Fase = 0 Then CallByName(F, "Scarica", CallType.Method) : Fase = 1

@@ -119,6 +119,17 @@ Module ProveLiveUpdate
                  Valore(Path.Combine(D, "app", "RT12.Mde"), "SELECT PathUltimoAggiornamento FROM IniTab") = "vecchio" AndAlso Not File.Exists(Path.Combine(D, "app", "RTA12.MOK")), Uscita)
     End Sub
 
+    Sub ProvaL3L4Errori()
+        Dim D As String = Prepara("l3c", "2026-01-01 10:00:00", "2026-02-01 10:00:00")
+        Directory.Delete(Path.Combine(D, "release"), True)
+        Dim Uscita As String = Live(D, "scarica", Riga)
+        Verifica("L3 a failed download is reported and nothing is installed", Uscita.Contains("MSG Errore: ") AndAlso Not Uscita.Contains("Prelievo dati ultimato") AndAlso Not File.Exists(Path.Combine(D, "app", "RT12.New")), Uscita)
+        D = Prepara("l4b", "2026-01-01 10:00:00", "2026-02-01 10:00:00")
+        File.Delete(Path.Combine(D, "app", "RTA12.MIK"))
+        Uscita = Live(D, "scarica", Riga)
+        Verifica("L4 with no RTA12.MIK of its own the update installs the release's", File.ReadAllText(Path.Combine(D, "app", "RTA12.MIK")) = "nuovo" AndAlso Uscita.Contains("MSG Aggiornamento effettuato con successo."), Uscita)
+    End Sub
+
     Sub ProvaL3Annulla()
         Dim D As String = Prepara("l3b", "2026-01-01 10:00:00", "2026-02-01 10:00:00")
         Dim Uscita As String = Live(D, "annulla", Riga, 2000)

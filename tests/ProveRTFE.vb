@@ -10,13 +10,13 @@ Module ProveRTFE
         CreaDb(Path.Combine(Dati, "Dati.mdb"), "002_RTFE/src/Schema/Dati.sql", Righe)
     End Sub
 
-    ' A FatturaPA 1.2 invoice from Cedente to Cessionario.
-    Function Fattura(Cartella As String, Nome As String, Cedente As String, Cessionario As String, Numero As String, Data As String) As String
+    ' A FatturaPA 1.2 invoice from Cedente to Cessionario (FPR12, or FPA12 for a public administration).
+    Function Fattura(Cartella As String, Nome As String, Cedente As String, Cessionario As String, Numero As String, Data As String, Optional Formato As String = "FPR12") As String
         Directory.CreateDirectory(Cartella)
         Dim Parte = Function(Ruolo As String, Piva As String) "<" & Ruolo & "><DatiAnagrafici><IdFiscaleIVA><IdPaese>IT</IdPaese><IdCodice>" & Piva &
             "</IdCodice></IdFiscaleIVA><Anagrafica><Denominazione>Ditta " & Piva & "</Denominazione></Anagrafica></DatiAnagrafici><Sede><Indirizzo>Via Roma 1</Indirizzo><CAP>00100</CAP><Comune>Roma</Comune><Provincia>RM</Provincia><Nazione>IT</Nazione></Sede></" & Ruolo & ">"
-        Dim Testo As String = "<?xml version=""1.0"" encoding=""UTF-8""?><p:FatturaElettronica versione=""FPR12"" xmlns:p=""http://ivaservizi.agenziaentrate.gov.it/docs/xsd/fatture/v1.2""><FatturaElettronicaHeader>" &
-            "<DatiTrasmissione><FormatoTrasmissione>FPR12</FormatoTrasmissione></DatiTrasmissione>" & Parte("CedentePrestatore", Cedente) & Parte("CessionarioCommittente", Cessionario) &
+        Dim Testo As String = "<?xml version=""1.0"" encoding=""UTF-8""?><p:FatturaElettronica versione=""" & Formato & """ xmlns:p=""http://ivaservizi.agenziaentrate.gov.it/docs/xsd/fatture/v1.2""><FatturaElettronicaHeader>" &
+            "<DatiTrasmissione><FormatoTrasmissione>" & Formato & "</FormatoTrasmissione></DatiTrasmissione>" & Parte("CedentePrestatore", Cedente) & Parte("CessionarioCommittente", Cessionario) &
             "</FatturaElettronicaHeader><FatturaElettronicaBody><DatiGenerali><DatiGeneraliDocumento><TipoDocumento>TD01</TipoDocumento><Data>" & Data & "</Data><Numero>" & Numero &
             "</Numero><ImportoTotaleDocumento>122.00</ImportoTotaleDocumento></DatiGeneraliDocumento></DatiGenerali></FatturaElettronicaBody></p:FatturaElettronica>"
         File.WriteAllText(Path.Combine(Cartella, Nome), Testo)
@@ -28,13 +28,13 @@ Module ProveRTFE
         Process.Start("bash", "-c ""cd " & Path.GetDirectoryName(Xml) & " && openssl req -x509 -newkey rsa:2048 -nodes -subj /CN=Firma -keyout k.pem -out c.pem 2>/dev/null && openssl cms -sign -binary -nodetach -outform DER -in " & Xml & " -signer c.pem -inkey k.pem -out " & P7m & """").WaitForExit()
     End Sub
 
-    ' Number:Stato of every EFatt row, by number.
-    Function Stati() As String
-        Return "" & Valore(Path.Combine(Dati, "Dati.mdb"), "SELECT group_concat(NumFat || ':' || Stato) FROM (SELECT NumFat, Stato FROM EFatt ORDER BY NumFat)")
+    ' Number:Stato (or Number:Esportata) of every EFatt row, by number.
+    Function Stati(Optional Esportata As Boolean = False) As String
+        Return "" & Valore(Path.Combine(Dati, "Dati.mdb"), "SELECT group_concat(NumFat || ':' || " & If(Esportata, "Esportata", "Stato") & ") FROM (SELECT * FROM EFatt ORDER BY NumFat)")
     End Function
 
     Function RTFE(Caso As String, Optional FileScelti As String = "") As String
-        Return Esegui("RTFE.exe", Caso, "", New Dictionary(Of String, String) From {{"PROVE_FILE", FileScelti}, {"PATH", Path.Combine(Radice, "stubs", "Explorer") & ":" & Environment.GetEnvironmentVariable("PATH")}})
+        Return Esegui("RTFE.exe", Caso, "", New Dictionary(Of String, String) From {{"PROVE_FILE", FileScelti}, {"LANG", "it_IT.UTF-8"}, {"PATH", Path.Combine(Radice, "stubs", "Explorer") & ":" & Environment.GetEnvironmentVariable("PATH")}})
     End Function
 
     Sub ProvaR1Avvio()
@@ -68,9 +68,15 @@ Module ProveRTFE
 
     Sub ProvaR5Esporta()
         Dim Da As String = Path.Combine(CartellaProve, "esporta")
-        PreparaDati("INSERT INTO EFatt (NumFat, PercorsoXML, DataFat, Stato, Esportata) VALUES ('A1', '" & Fattura(Da, "IT01234567890_00011.xml", NostraPIVA, "05555555555", "A1", "2026-01-15") & "', '2026-01-15 00:00:00', 100, 0)",
-                    "INSERT INTO EFatt (NumFat, PercorsoXML, DataFat, Stato, Esportata) VALUES ('B2', '" & Fattura(Da, "IT01234567890_00012.xml", NostraPIVA, "05555555555", "B2", "2026-02-15") & "', '2026-02-15 00:00:00', 100, 0)",
-                    "INSERT INTO EFatt (NumFat, PercorsoXML, DataFat, Stato, Esportata) VALUES ('C3', '/nessuno.xml', '2026-03-15 00:00:00', 100, 1)")
+        Dim Riga = Function(Numero As String, Xml As String, Data As String, Stato As Integer, Esportata As Integer, Consegna As String) "INSERT INTO EFatt (NumFat, PercorsoXML, DataFat, DataConsegna, Stato, Esportata) VALUES ('" &
+            Numero & "', '" & Xml & "', '" & Data & " 00:00:00', '" & Consegna & " 00:00:00', " & Stato & ", " & Esportata & ")"
+        Dim Emessa = Function(Cartella As String, Nome As String, Numero As String) Fattura(Cartella, Nome, NostraPIVA, "05555555555", Numero, "2026-01-15")
+        ' Beside the months' invoices: a discarded one (Stato 110) and an exported one in January, a received one listed by
+        ' its delivery month, and one whose file shares B2's name.
+        PreparaDati(Riga("A1", Emessa(Da, "IT01234567890_00011.xml", "A1"), "2026-01-15", 100, 0, "2026-01-15"), Riga("B2", Emessa(Da, "IT01234567890_00012.xml", "B2"), "2026-02-15", 100, 0, "2026-02-15"),
+                    Riga("C3", "/nessuno.xml", "2026-03-15", 100, 1, "2026-03-15"), Riga("D4", Emessa(Da, "IT01234567890_00013.xml", "D4"), "2026-01-16", 110, 0, "2026-01-16"),
+                    Riga("E5", Emessa(Da, "IT01234567890_00014.xml", "E5"), "2026-01-17", 100, 1, "2026-01-17"), Riga("F6", Emessa(Da, "IT09876543210_00016.xml", "F6"), "2025-12-20", 1, 0, "2026-01-05"),
+                    Riga("G7", Emessa(Da & "/altra", "IT01234567890_00012.xml", "G7"), "2026-02-16", 100, 0, "2026-02-16"))
         Dim Zip As String = Path.Combine(Da, "FattureXML.zip")
         Dim Registro As String = Path.Combine(Radice, "stubs", "Explorer", "bin", "Debug", "net48", "explorer.log")
         If File.Exists(Registro) Then File.Delete(Registro)
@@ -79,7 +85,7 @@ Module ProveRTFE
         Verifica("R5 with no row selected the export asks for one", Uscita.Contains("MSG E' necessario selezionare almeno un rigo!"), Uscita)
         Dim Voci As String() = If(File.Exists(Zip), IO.Compression.ZipFile.OpenRead(Zip).Entries.Select(Function(E) E.FullName).OrderBy(Function(N) N).ToArray(), {})
         Verifica("R5 the two months go into a ZIP with their XML files and FattureXML.csv, Esportata set",
-                 String.Join(",", Voci) = "FattureXML.csv,IT01234567890_00011.xml,IT01234567890_00012.xml" AndAlso Valore(Path.Combine(Dati, "Dati.mdb"), "SELECT count(*) FROM EFatt WHERE Esportata") = 3, Uscita & String.Join(",", Voci))
+                 String.Join(",", Voci) = "FattureXML.csv,IT01234567890_00011.xml,IT01234567890_00012.xml,IT09876543210_00016.xml" AndAlso Stati(True) = "A1:1,B2:1,C3:1,D4:0,E5:1,F6:1,G7:0", Uscita & String.Join(",", Voci))
         Threading.Thread.Sleep(1000)
         Verifica("R5 the folder of the ZIP is opened in Explorer", File.Exists(Registro) AndAlso File.ReadAllText(Registro).Contains(Da), Uscita)
     End Sub
@@ -140,19 +146,25 @@ Module ProveRTFE
                     "INSERT INTO EFatt (UIDPec, NumFat, PercorsoXML, DataConsegna, Stato) VALUES (3, 'C3', '/x/IT01234567890_00013.xml', '2026-01-10 00:00:00', 100)")
         Dim Firmata As String = Fattura(Path.Combine(Da, "p7m"), "IT06666666666_00002.xml", "06666666666", NostraPIVA, "F2", "2026-02-11")
         Firma(Firmata, Da & "/IT06666666666_00002.xml.p7m")
+        File.WriteAllText(Da & "/IT04444444444_00003.xml.p7m", "rotto")
         Dim Sdi = Function(File As String) Mail("sdi01@pec.fatturapa.it", "fatture@localhost", File, True)
         Casella(False, Sdi(Notifica(Da, "RC", "IT01234567890_00011.xml")), Sdi(Notifica(Da, "NS", "IT01234567890_00012.xml")), Sdi(Notifica(Da, "MC", "IT01234567890_00013.xml")),
                 Mail("altri@localhost", "fatture@localhost", Fattura(Da, "IT03333333333_00009.xml", "03333333333", NostraPIVA, "X9", "2026-02-01")),
-                Sdi(Fattura(Da, "IT05555555555_00001.xml", "05555555555", NostraPIVA, "F1", "2026-02-10")), Sdi(Da & "/IT06666666666_00002.xml.p7m"))
+                Sdi(Fattura(Dati & "/FattureElettroniche/" & Anno & "/Ricevute/Contabilizzate", "IT05555555555_00001.xml", "05555555555", NostraPIVA, "F1", "2026-02-10", "FPA12")), Sdi(Da & "/IT06666666666_00002.xml.p7m"), Sdi(Da & "/IT04444444444_00003.xml.p7m"))
         Dim Db As String = Path.Combine(Dati, "Dati.mdb")
         Dim Uscita As String = RTFE("ricevute")
         Dim Righe As String = Stati()
-        Verifica("R2 the two invoices from the SDI are saved with their supplier (Stato 1) and the grid shows them",
-                 Righe.Contains("F1:1,F2:1") AndAlso Uscita.Contains("RIGHE 5") AndAlso Valore(Db, "SELECT count(*) FROM [clienti e fornitori]") = 2 AndAlso
-                 File.Exists(Dati & "/FattureElettroniche/" & Anno & "/Ricevute/IT05555555555_00001.xml") AndAlso File.Exists(Dati & "/FattureElettroniche/" & Anno & "/Ricevute/IT06666666666_00002.xml.p7m"), Righe & Uscita)
+        Verifica("R2 the two invoices from the SDI (FPA12, FPR12 signed) are saved with their supplier (Stato 1), past a corrupt .p7m; the grid shows them",
+                 Righe.Contains("F1:1,F2:1") AndAlso Uscita.Contains("RIGHE 5") AndAlso Valore(Db, "SELECT count(*) FROM [clienti e fornitori]") = 2 AndAlso Uscita.Contains("MSG Errore decodifica file firmato p7m") AndAlso
+                 File.Exists(Dati & "/FattureElettroniche/" & Anno & "/Ricevute/IT06666666666_00002.xml.p7m"), Righe & Uscita)
         Verifica("R2 the RC, NS and MC notifications set their invoices to 102, 110 and 120", Righe = "A1:102,B2:110,C3:120,F1:1,F2:1", Righe)
         Uscita = RTFE("ricevute")
         Verifica("R2 a second run fetches nothing new", Uscita.Contains("RIGHE 5") AndAlso Valore(Db, "SELECT count(*) FROM EFatt") = 5, Uscita)
+        ' A sent invoice older than the last received one: the mails since the last received before it (F1) are read again.
+        Valore(Db, "UPDATE EFatt SET UIDPec = 1, DataConsegna = '2026-01-20 00:00:00' WHERE NumFat = 'F1'; UPDATE EFatt SET DataConsegna = '2026-02-05 00:00:00' WHERE NumFat = 'F2'; INSERT INTO EFatt (UIDPec, NumFat, DataConsegna, Stato) VALUES (9, 'S0', '2026-02-03 00:00:00', 100)")
+        Uscita = RTFE("ricevute")
+        Verifica("R2 with the dates read month first, F1 (filed under Contabilizzate) is fetched again and keeps its path", Stati() = "A1:102,B2:110,C3:120,F1:1,F2:1,S0:100" AndAlso
+                 Valore(Db, "SELECT UIDPec > 1 AND PercorsoXML = '" & Dati & "\FattureElettroniche\" & Anno & "\Ricevute\Contabilizzate\IT05555555555_00001.xml' FROM EFatt WHERE NumFat = 'F1'") = 1, Stati() & Uscita)
         ' dovecot looks at its passwd file at most once a second.
         File.WriteAllText("/tmp/dovecot/passwd", "fatture:{PLAIN}un'altra") : Threading.Thread.Sleep(1100)
         Try

@@ -26,6 +26,13 @@ Public Class Form1
             ProgressBar1.Value = 0
             Exit Sub
         End If
+        If e.Error IsNot Nothing Then
+            ProgressBar1.Value = 0
+            Beep()
+            MsgBox("Errore: " & e.Error.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "WELNOLIO Live Update")
+            Cursor = Cursors.Default
+            Exit Sub
+        End If
         ProgressBar1.Value = 100
         MsgBox("Prelievo dati ultimato.", MsgBoxStyle.OkOnly Or MsgBoxStyle.Information, "WELNOLIO Live Update")
         Cursor = Cursors.Default
@@ -191,7 +198,7 @@ Public Class Form1
             Try
                 Cmd_aggiornamento.ExecuteNonQuery()
             Catch ex As Exception
-
+                MsgBox("Errore: " & Err.Description, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "WELNOLIO Live Update")
             End Try
         Next
         Cmd_aggiornamento.CommandText = "DELETE InstalledPrinters.* FROM InstalledPrinters;"
@@ -239,7 +246,7 @@ Public Class Form1
             Try
                 Cmd_aggiornamento.ExecuteNonQuery()
             Catch ex As Exception
-
+                MsgBox("Errore: " & Err.Description, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "WELNOLIO Live Update")
             End Try
         Next
         Cmd_aggiornamento.CommandText = "DELETE ModuliAggiunti.* FROM ModuliAggiunti;"
@@ -287,7 +294,7 @@ Public Class Form1
             Try
                 Cmd_aggiornamento.ExecuteNonQuery()
             Catch ex As Exception
-
+                MsgBox("Errore: " & Err.Description, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "WELNOLIO Live Update")
             End Try
         Next
         Cmd_aggiornamento.CommandText = "DELETE Margini_Rpt.* FROM Margini_Rpt;"
@@ -335,7 +342,7 @@ Public Class Form1
             Try
                 Cmd_aggiornamento.ExecuteNonQuery()
             Catch ex As Exception
-
+                MsgBox("Errore: " & Err.Description, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "WELNOLIO Live Update")
             End Try
         Next
         Cmd_aggiornamento.CommandText = "DELETE Pulsanti.* FROM Pulsanti;"
@@ -383,7 +390,7 @@ Public Class Form1
             Try
                 Cmd_aggiornamento.ExecuteNonQuery()
             Catch ex As Exception
-
+                MsgBox("Errore: " & Err.Description, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "WELNOLIO Live Update")
             End Try
         Next
         MyConnectionODB_ptrRT.Close()
@@ -402,7 +409,9 @@ Public Class Form1
             If Dir(strPath_RT & "RTA12.MOK") <> "" Then
                 File.Delete(strPath_RT & "RTA12.MOK")
             End If
-            FileCopy(strPath_RT & "RTA12.MIK", strPath_RT & "RTA12.MOK")
+            If Dir(strPath_RT & "RTA12.MIK") <> "" Then
+                FileCopy(strPath_RT & "RTA12.MIK", strPath_RT & "RTA12.MOK")
+            End If
             If Dir(strPath_RT & "RTA12.MIK") <> "" Then
                 File.Delete(strPath_RT & "RTA12.MIK")
             End If
@@ -505,19 +514,21 @@ Public Class Form1
             Beep()
             MsgBox("Errore: " & Err.Description, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "WELNOLIO Live Update")
             Cursor = Cursors.Default
+            MyConnectionODB_Ditte.Close()
             Exit Sub
         End Try
         Dim strRichiesta As String = ""
         For Each Riga As Object In DtASet_Ditte.Tables("Ditte").Rows
             strRichiesta = "/welnolio/LiveUpdRT12/Check.asp?INFO=" & G_strLic & "*F*"
             For Each Col As DataColumn In DtASet_Ditte.Tables("Ditte").Columns
-                strRichiesta = strRichiesta & Nz(Riga.item(Col), "") & "*F*"
+                strRichiesta = strRichiesta & Uri.EscapeDataString(CStr(Nz(Riga.item(Col), "")).Replace("&", "§")) & "*F*"
             Next
             Risposta = Await GetRequest("Http://" & IpServer & Replace(strRichiesta, "&", "§"))
             If InStr(Risposta, "VABENESCRITTURA") = 0 Then
                 Beep()
                 MsgBox("Errore 002 di comunicazione con il Computer Host", MsgBoxStyle.Critical, "WELNOLIO Live Update")
                 Cursor = Cursors.Default
+                MyConnectionODB_Ditte.Close()
                 Exit Sub
             End If
         Next

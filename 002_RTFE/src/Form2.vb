@@ -20,17 +20,20 @@ Public Class Form2
         Else
             SelectSQL = "AND EFatt.Esportata= False"
         End If
-        ' The grid's months are grouped by DataFat for every row. Only rows with Stato below 2, or
-        ' 100 and above except 110, are counted.
-        Comando.CommandText = "SELECT DISTINCT Year([DataFat]) AS Anno, Month([DataFat]) AS Mese, Count(EFatt.idef) AS N_Fatt 
+        ' The grid's months are those the export selects by: DataConsegna for rows with Stato below 2
+        ' that have one, DataFat for the others. Only rows with Stato below 2, or 100 and above except
+        ' 110, are counted.
+        Comando.CommandText = "SELECT DISTINCT IIf([Stato]<2 And [DataConsegna] Is Not Null,Year([DataConsegna]),Year([DataFat])) AS Anno, IIf([Stato]<2 And [DataConsegna] Is Not Null,Month([DataConsegna]),Month([DataFat])) AS Mese, Count(EFatt.idef) AS N_Fatt 
         FROM EFatt 
-        WHERE ((((EFatt.Stato)<2 Or (EFatt.Stato)>=100) And (EFatt.Stato)<>110) " & SelectSQL & ") GROUP BY Year([DataFat]), Month([DataFat])"
+        WHERE ((((EFatt.Stato)<2 Or (EFatt.Stato)>=100) And (EFatt.Stato)<>110) " & SelectSQL & ") GROUP BY IIf([Stato]<2 And [DataConsegna] Is Not Null,Year([DataConsegna]),Year([DataFat])), IIf([Stato]<2 And [DataConsegna] Is Not Null,Month([DataConsegna]),Month([DataFat]))"
         Dim DatiFatture As New OleDb.OleDbDataAdapter(Comando)
         DatiFatture.Fill(Data, "FattureDaEsportare")
 
 
         If Data.Tables("FattureDaEsportare").Rows.Count > 0 Then
             DataGridView1.DataSource = Data.Tables("FattureDaEsportare")
+        Else
+            DataGridView1.DataSource = Nothing
         End If
         ConnessioneDB.Close()
     End Sub
@@ -47,13 +50,15 @@ Public Class Form2
 
                 ' One subquery per selected month, joined by " UNION ALL " (11 characters, trimmed
                 ' after the loop); for example, two selected months give two subqueries and four
-                ' parameters. This query has no Stato or Esportata filter, and rows with Stato<2
-                ' are matched by DataConsegna rather than DataFat.
-                SQLFattureDaEsportare = SQLFattureDaEsportare & "SELECT EFatt.*, IIf([Stato]<2,Year([DataConsegna]),Year([DataFat])) AS Anno, 
-                    IIf([Stato]<2,Month([DataConsegna]),Month([DataFat])) AS Mese 
+                ' parameters. Like the grid, it takes the Stato values the grid counts, leaves out
+                ' exported rows unless Mostra tutte is checked, and matches rows with Stato<2 by
+                ' DataConsegna (when they have one) rather than DataFat.
+                SQLFattureDaEsportare = SQLFattureDaEsportare & "SELECT EFatt.*, IIf([Stato]<2 And [DataConsegna] Is Not Null,Year([DataConsegna]),Year([DataFat])) AS Anno, 
+                    IIf([Stato]<2 And [DataConsegna] Is Not Null,Month([DataConsegna]),Month([DataFat])) AS Mese 
                     FROM EFatt
-                    WHERE (((IIf([Stato]<2,Year([DataConsegna]),Year([DataFat])))=?) AND 
-                    ((IIf([Stato]<2,Month([DataConsegna]),Month([DataFat])))=?))" & vbCrLf & " UNION ALL "
+                    WHERE (((IIf([Stato]<2 And [DataConsegna] Is Not Null,Year([DataConsegna]),Year([DataFat])))=?) AND 
+                    ((IIf([Stato]<2 And [DataConsegna] Is Not Null,Month([DataConsegna]),Month([DataFat])))=?)) AND 
+                    (((EFatt.Stato)<2 Or (EFatt.Stato)>=100) And (EFatt.Stato)<>110) " & IIf(MostraTutte.Checked, "", "AND EFatt.Esportata= False") & vbCrLf & " UNION ALL "
                 ' Anno then Mese for each selected row, in the same order as the two ?
                 ' placeholders in its subquery, because OLE DB binds parameters by position and
                 ' ignores their names.
@@ -97,9 +102,9 @@ Public Class Form2
                     rigacsv = rigacsv.Substring(0, rigacsv.Length - 2)
                     writer.WriteLine(rigacsv)
                     For Each Rowdati As DataRow In Data.Tables("FattureDaEsportare").Rows
-                        ' Rows whose XML file name has already been copied are skipped, so they
-                        ' get neither a copy nor a CSV line.
-                        If File.Exists(TempPath & Path.GetFileName(Rowdati.Item("PercorsoXML"))) = False Then
+                        ' Rows with no XML file, or whose XML file name has already been copied, are
+                        ' skipped: they get neither a copy nor a CSV line, and are not flagged below.
+                        If File.Exists(Rowdati.Item("PercorsoXML") & "") AndAlso File.Exists(TempPath & Path.GetFileName(Rowdati.Item("PercorsoXML"))) = False Then
                             File.Copy(Rowdati.Item("PercorsoXML"), TempPath & Path.GetFileName(Rowdati.Item("PercorsoXML")))
                             rigacsv = ""
                             For CounterColumn As Integer = 0 To Rowdati.ItemArray.Length - 1
@@ -113,6 +118,8 @@ Public Class Form2
                             Next
                             rigacsv = rigacsv.Substring(0, rigacsv.Length - 2)
                             writer.WriteLine(rigacsv)
+                        Else
+                            Rowdati.Delete()
                         End If
 
 
@@ -145,12 +152,13 @@ Public Class Form2
                         ' AGGIORNO LO STATO EFatt delle fatture esportate.
 
                         Dim idList As List(Of Integer) = Data.Tables("FattureDaEsportare").AsEnumerable() _
+                                           .Where(Function(row) row.RowState <> DataRowState.Deleted) _
                                            .Select(Function(row) row.Field(Of Integer)("IDEF")) _
                                            .ToList()
 
                         ' The Esportata flag is set only after the ZIP has been created. It covers
-                        ' every loaded IDEF, including rows skipped as duplicates, and a ZIP
-                        ' failure leaves all flags unchanged.
+                        ' every loaded IDEF whose file went into the ZIP, and a ZIP failure leaves
+                        ' all flags unchanged.
                         If idList.Count > 0 Then
                             ' Creazione della query di aggiornamento
                             Comando.Parameters.Clear()

@@ -69,6 +69,7 @@ Module ImapExamples
             End If
 
             Dim ControllaCorretezza As Boolean = False
+            Dim culture As New System.Globalization.CultureInfo("en-US")
             SQLstring = "SELECT top 1 DataConsegna FROM EFatt WHERE (Stato = 100 AND UIDPec > 0) ORDER BY DataConsegna, UIDPec DESC;"
             Comando = New OleDbCommand(SQLstring, connessioneDB)
             da = New OleDbDataAdapter(Comando)
@@ -79,7 +80,7 @@ Module ImapExamples
                 DataMinimaValida = Convert.ToDateTime(ds.Tables("InviateCheck").Rows(0)("DataConsegna"))
 
                 If DataMinimaValida < DataUltima Then
-                    SQLstring = "SELECT top 1 UIDPec, DataConsegna FROM EFatt WHERE (Stato < 3 AND DataConsegna < #" & DataMinimaValida & "#) ORDER BY DataConsegna DESC, UIDPec DESC;"
+                    SQLstring = "SELECT top 1 UIDPec, DataConsegna FROM EFatt WHERE (Stato < 3 AND DataConsegna < #" & DataMinimaValida.ToString(culture) & "#) ORDER BY DataConsegna DESC, UIDPec DESC;"
                     Comando = New OleDbCommand(SQLstring, connessioneDB)
                     da = New OleDbDataAdapter(Comando)
                     da.Fill(ds, "RicevuteCorrect")
@@ -88,7 +89,7 @@ Module ImapExamples
                         LastUidPec = Convert.ToInt64(row("UIDPec"))
                         DataUltima = Convert.ToDateTime(row("DataConsegna"))
 
-                        SQLstring = "SELECT UIDPec FROM EFatt WHERE (Stato < 3 AND DataConsegna > #" & DataMinimaValida.AddDays(-2) & "#) ORDER BY DataConsegna DESC, UIDPec DESC;"
+                        SQLstring = "SELECT UIDPec FROM EFatt WHERE (Stato < 3 AND DataConsegna > #" & DataMinimaValida.AddDays(-2).ToString(culture) & "#) ORDER BY DataConsegna DESC, UIDPec DESC;"
                         Comando = New OleDbCommand(SQLstring, connessioneDB)
                         da = New OleDbDataAdapter(Comando)
                         da.Fill(ds, "ListaRicevuteCorrect")
@@ -101,7 +102,7 @@ Module ImapExamples
             End If
 
             If Not ControllaCorretezza Then
-                SQLstring = "SELECT UIDPec FROM EFatt WHERE (Stato < 3 AND DataConsegna > #" & If(DataUltima = Date.MinValue, DataUltima, DataUltima.AddDays(-1)) & "#) ORDER BY DataConsegna DESC, UIDPec DESC;"
+                SQLstring = "SELECT UIDPec FROM EFatt WHERE (Stato < 3 AND DataConsegna > #" & If(DataUltima = Date.MinValue, DataUltima, DataUltima.AddDays(-1)).ToString(culture) & "#) ORDER BY DataConsegna DESC, UIDPec DESC;"
                 Comando = New OleDbCommand(SQLstring, connessioneDB)
                 da = New OleDbDataAdapter(Comando)
                 da.Fill(ds, "ListaRicevuteCorrect")
@@ -182,6 +183,7 @@ Module ImapExamples
 
         Catch ex As Exception
             MsgBox("Errore PEC: " & ex.Message)
+            client.Dispose()
             Exit Sub
         End Try
 
@@ -393,6 +395,10 @@ Module ImapExamples
             Try
                 FatturaXML.Load(NomeFileConPercorso)   'Carica Fattura
             Catch ex As Exception
+                MsgBox("Fattura non corretta: " & NomeFileConPercorso, MsgBoxStyle.Exclamation)
+                If FileP7M Then
+                    File.Delete(NomeFileConPercorso)
+                End If
                 Return -1
             End Try
 
@@ -729,6 +735,8 @@ Module ImapExamples
             DecodificaFileP7m(PercorsoCompletoFile)
             PercorsoCompletoFile = PercorsoCompletoFile.Substring(0, Len(PercorsoCompletoFile) - 4)
             FileP7M = True
+            ' A signed file that could not be decoded has been reported: the next attachment follows.
+            If Not File.Exists(PercorsoCompletoFile) Then Return True
         End If
         If Stato = 200 Then 'Notifica
             GestioneNotifica(PercorsoCompletoFile, connessioneDB)
@@ -740,7 +748,7 @@ Module ImapExamples
 
             'VERIFICHE GENERICHE FATTURE
             'Tento la ricostruzione della fattura solo se versione corretta
-            If LeggiValoreElemento(FatturaXML, "FormatoTrasmissione") = "FPR12" Then
+            If LeggiValoreElemento(FatturaXML, "FormatoTrasmissione") = "FPR12" Or LeggiValoreElemento(FatturaXML, "FormatoTrasmissione") = "FPA12" Then
                 'LETTURA DATI PER RICERCA ESISTENZA CF
 
                 Dim TD = LeggiValoreElemento(FatturaXML, "DatiGenerali/DatiGeneraliDocumento/TipoDocumento")
@@ -823,7 +831,7 @@ Module ImapExamples
 
                         'Se il fornitore non è presente lo inserisco e prelevo l'ID
                         SqlCmd.CommandText = "INSERT INTO [clienti e fornitori] ( RifIdSgl, denominazione, indirizzo, cap, comune, picf, cliente, UsaValuta, UsaLingua, Utente, [RifCli/For], Attivo, CodFis, RifTC, DataRegCli)
-                                VALUES (" & Provid & ", '" & Denominazione.Replace("'", "''") & "', '" & Left(Indirizzo.Replace("'", "''"), 50) & "', 
+                                VALUES (" & Provid & ", '" & Denominazione.Replace("'", "''") & "', '" & Left(Indirizzo, 50).Replace("'", "''") & "', 
                                     @CAP, '" & Comune.Replace("'", "''") & "', @picf, @CliFor, 1, 1, 0, 0, True, '', 0, #" & Date.Now.ToString(culture) & "# )"
                         SqlCmd.Parameters.AddWithValue("@CAP", CAP)
                         SqlCmd.Parameters.AddWithValue("@picf", PartitaIva)
@@ -843,7 +851,7 @@ Module ImapExamples
                     Dim Culture1 As New System.Globalization.CultureInfo("en-US")
                     Dim PercorsoCompletoFileDB As String = IIf(FileP7M, PercorsoCompletoFile & ".p7m", PercorsoCompletoFile)
 
-                    If Contabilizzata Then PercorsoCompletoFileDB = PercorsoCompletoFileDB.Replace("\Ricevute\", "Ricevute\Contabilizzate\")
+                    If Contabilizzata Then PercorsoCompletoFileDB = percorso & "\FattureElettroniche\" & anno & "\Ricevute\Contabilizzate\" & Path.GetFileName(PercorsoCompletoFileDB)
 
                     SqlCmd.Parameters.Clear()
                     If IDXML > 0 Then

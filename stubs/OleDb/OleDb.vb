@@ -153,6 +153,8 @@ Namespace Global.System.Data.OleDb
                             Riga(Lettore.GetName(Indice)) = OleDbCommand.ValoreJet(Lettore.GetValue(Indice))
                         Next
                         Tabella.Rows.Add(Riga)
+                        ' As Fill does (AcceptChangesDuringFill): the rows come in unchanged.
+                        Riga.AcceptChanges()
                         Righe += 1
                     End While
                 End Using

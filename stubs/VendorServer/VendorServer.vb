@@ -3,7 +3,7 @@
 '   /UPD_VENDOR12.Htm           the primary page: <IPMIKA> names this stand-in (localhost:port)
 '   /welnolio/LiveUpdRT12/Check.asp   INIZIOTRASMISSIONE, each company row (appended to the rows file), FINETRASMISSIONE
 '   /welnolio/LiveUpdRT12/LiveUpd.asp the licence server: it always refuses ("NON AUTORIZZATO")
-'   /LURT12/RealTime12.zip      the release folder zipped; bytes per second (0 = no limit) stands for the line's speed
+'   /LURT12/RealTime12.zip      the release folder zipped (404 with no release folder); bytes per second (0 = no limit) stands for the line's speed
 Imports System.IO
 Imports System.IO.Compression
 Imports System.Net
@@ -52,7 +52,7 @@ Module VendorServer
                 End If
             ElseIf Percorso.EndsWith("/liveupd.asp") Then
                 Risposta = "NON AUTORIZZATO"
-            ElseIf Percorso.EndsWith("/realtime12.zip") Then
+            ElseIf Percorso.EndsWith("/realtime12.zip") AndAlso Directory.Exists(CartellaRelease) Then
                 Dim Zip As String = Path.GetTempFileName()
                 File.Delete(Zip)
                 ZipFile.CreateFromDirectory(CartellaRelease, Zip)
