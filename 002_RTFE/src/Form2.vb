@@ -5,6 +5,13 @@ Imports System.IO.Compression
 
 Public Class Form2
     Dim ConnessioneDB As New OleDb.OleDbConnection
+    ' Set by each load: leaves out exported rows unless Mostra tutte is checked.
+    Dim SelectSQL As String
+    ' The month an invoice is listed and exported in: DataConsegna for rows with Stato below 2 that
+    ' have one, DataFat for the others. Only rows with Stato below 2, or 100 and above except 110, count.
+    Const AnnoSQL As String = "IIf([Stato]<2 And [DataConsegna] Is Not Null,Year([DataConsegna]),Year([DataFat]))"
+    Const MeseSQL As String = "IIf([Stato]<2 And [DataConsegna] Is Not Null,Month([DataConsegna]),Month([DataFat]))"
+    Const StatiSQL As String = "(((EFatt.Stato)<2 Or (EFatt.Stato)>=100) And (EFatt.Stato)<>110)"
     Private Sub Form2_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' APRE LA CONNESSIONE AL DATABASE
         ConnessioneDB.ConnectionString = ConnStringDati
@@ -14,18 +21,14 @@ Public Class Form2
         Dim Comando As New OleDb.OleDbCommand
         Comando.Connection = ConnessioneDB
         Comando.CommandType = CommandType.Text
-        Dim SelectSQL As String
         If MostraTutte.Checked = True Then
             SelectSQL = ""
         Else
             SelectSQL = "AND EFatt.Esportata= False"
         End If
-        ' The grid's months are those the export selects by: DataConsegna for rows with Stato below 2
-        ' that have one, DataFat for the others. Only rows with Stato below 2, or 100 and above except
-        ' 110, are counted.
-        Comando.CommandText = "SELECT DISTINCT IIf([Stato]<2 And [DataConsegna] Is Not Null,Year([DataConsegna]),Year([DataFat])) AS Anno, IIf([Stato]<2 And [DataConsegna] Is Not Null,Month([DataConsegna]),Month([DataFat])) AS Mese, Count(EFatt.idef) AS N_Fatt 
+        Comando.CommandText = "SELECT DISTINCT " & AnnoSQL & " AS Anno, " & MeseSQL & " AS Mese, Count(EFatt.idef) AS N_Fatt 
         FROM EFatt 
-        WHERE ((((EFatt.Stato)<2 Or (EFatt.Stato)>=100) And (EFatt.Stato)<>110) " & SelectSQL & ") GROUP BY IIf([Stato]<2 And [DataConsegna] Is Not Null,Year([DataConsegna]),Year([DataFat])), IIf([Stato]<2 And [DataConsegna] Is Not Null,Month([DataConsegna]),Month([DataFat]))"
+        WHERE (" & StatiSQL & " " & SelectSQL & ") GROUP BY " & AnnoSQL & ", " & MeseSQL
         Dim DatiFatture As New OleDb.OleDbDataAdapter(Comando)
         DatiFatture.Fill(Data, "FattureDaEsportare")
 
@@ -50,15 +53,13 @@ Public Class Form2
 
                 ' One subquery per selected month, joined by " UNION ALL " (11 characters, trimmed
                 ' after the loop); for example, two selected months give two subqueries and four
-                ' parameters. Like the grid, it takes the Stato values the grid counts, leaves out
-                ' exported rows unless Mostra tutte is checked, and matches rows with Stato<2 by
-                ' DataConsegna (when they have one) rather than DataFat.
-                SQLFattureDaEsportare = SQLFattureDaEsportare & "SELECT EFatt.*, IIf([Stato]<2 And [DataConsegna] Is Not Null,Year([DataConsegna]),Year([DataFat])) AS Anno, 
-                    IIf([Stato]<2 And [DataConsegna] Is Not Null,Month([DataConsegna]),Month([DataFat])) AS Mese 
+                ' parameters. It selects the rows the grid counts, by the same month.
+                SQLFattureDaEsportare = SQLFattureDaEsportare & "SELECT EFatt.*, " & AnnoSQL & " AS Anno, 
+                    " & MeseSQL & " AS Mese 
                     FROM EFatt
-                    WHERE (((IIf([Stato]<2 And [DataConsegna] Is Not Null,Year([DataConsegna]),Year([DataFat])))=?) AND 
-                    ((IIf([Stato]<2 And [DataConsegna] Is Not Null,Month([DataConsegna]),Month([DataFat])))=?)) AND 
-                    (((EFatt.Stato)<2 Or (EFatt.Stato)>=100) And (EFatt.Stato)<>110) " & IIf(MostraTutte.Checked, "", "AND EFatt.Esportata= False") & vbCrLf & " UNION ALL "
+                    WHERE (((" & AnnoSQL & ")=?) AND 
+                    ((" & MeseSQL & ")=?)) AND 
+                    " & StatiSQL & " " & SelectSQL & vbCrLf & " UNION ALL "
                 ' Anno then Mese for each selected row, in the same order as the two ?
                 ' placeholders in its subquery, because OLE DB binds parameters by position and
                 ' ignores their names.

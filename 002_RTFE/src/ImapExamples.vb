@@ -748,7 +748,8 @@ Module ImapExamples
 
             'VERIFICHE GENERICHE FATTURE
             'Tento la ricostruzione della fattura solo se versione corretta
-            If LeggiValoreElemento(FatturaXML, "FormatoTrasmissione") = "FPR12" Or LeggiValoreElemento(FatturaXML, "FormatoTrasmissione") = "FPA12" Then
+            Dim FormatoTrasmissione = LeggiValoreElemento(FatturaXML, "FormatoTrasmissione")
+            If FormatoTrasmissione = "FPR12" Or FormatoTrasmissione = "FPA12" Then
                 'LETTURA DATI PER RICERCA ESISTENZA CF
 
                 Dim TD = LeggiValoreElemento(FatturaXML, "DatiGenerali/DatiGeneraliDocumento/TipoDocumento")
