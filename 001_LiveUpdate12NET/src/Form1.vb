@@ -433,7 +433,7 @@ Public Class Form1
             Shell(My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\MSACCESS.EXE", "Path", Nothing) & "MsAccess.exe " & "/Runtime /WrkGrp " & Chr(34) & strPath_RT & "WelnolioRt.Mdw" & Chr(34) & " " _
               & Chr(34) & strPath_RT & "RTupdate12.mde" & Chr(34) & " /User Develop /Pwd " & Password_RT & " /Cmd RTdir=" & Path_ptr_RT12 & "#RTdir",
             AppWinStyle.MinimizedFocus, False)
-        Catch eeee As Exception
+        Catch ex As Exception
             MsgBox("Errore Avvio Runtime")
         End Try
         Me.Close()

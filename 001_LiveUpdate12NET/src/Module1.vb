@@ -28,8 +28,7 @@ Module Module1
         Using client As New System.Net.Http.HttpClient
             Using response As System.Net.Http.HttpResponseMessage = Await client.GetAsync(url)
                 Using content As System.Net.Http.HttpContent = response.Content
-                    Dim mycontent As String = Await content.ReadAsStringAsync
-                    Return mycontent
+                    Return Await content.ReadAsStringAsync
                 End Using
             End Using
         End Using
