@@ -2,12 +2,9 @@ Module Globali
     Public PEC_Ditta As String = ""
     Public Server_IMAP As String = ""
     Public PEC_Psw As String = ""
-    ''' <summary>
-    ''' Nothing assigned to an Integer gives 0, so both ports read 0 until set.
-    ''' </summary>
-    Public Porta_IMAP As Integer = Nothing
+    Public Porta_IMAP As Integer
     Public Server_SMTP As String = ""
-    Public Porta_SMTP As Integer = Nothing
+    Public Porta_SMTP As Integer
     Public PIVA As String = ""
     Public CF_Trasmitt As String = ""
     Public PercorsoF As String = ""

@@ -50,7 +50,7 @@ Module ImapExamples
             TuttiUID = TuttiUID.Reverse.ToList
 
 
-            If connessioneDB.State <> ConnectionState.Open AndAlso connessioneDB.State <> ConnectionState.Open Then
+            If connessioneDB.State <> ConnectionState.Open Then
                 connessioneDB.Open()
             End If
 
@@ -127,10 +127,7 @@ Module ImapExamples
             For Each uid As UniqueId In TuttiUID
                 Dim message = client.Inbox.GetMessage(uid)
 
-                Dim DataConsegna As Date
-                Dim Datepec As New DateTimeOffset
-                Datepec = message.Date
-                DataConsegna = Datepec.UtcDateTime
+                Dim DataConsegna As Date = message.Date.UtcDateTime
                 message.WriteTo(String.Format("{0}.eml", uid))
                 Dim EmlAllegato = TrovaEML(message)
                 Dim anno As String
@@ -369,9 +366,9 @@ Module ImapExamples
         Form1.TextCaricamento.Text = ""
     End Sub
 
-    Public Function ImportaFile(NomeFileConPercorso As String, connessioneDB As OleDbConnection, percorso As String, PIVA As String) As BootMode 'Ricevute Or Inviate
+    Public Function ImportaFile(NomeFileConPercorso As String, connessioneDB As OleDbConnection, percorso As String, PIVA As String) As Boolean 'Ricevute Or Inviate
         Dim DataAccoglienza As Date
-        Dim Risposta As BootMode
+        Dim Risposta As Boolean
         Dim FileP7M As Boolean = False
         Dim NomeFileMetaDati As String = NomeFileConPercorso & "_metaDato.xml"
         'VERIFICO LA PRESENZA DI P7M
@@ -399,7 +396,7 @@ Module ImapExamples
                 If FileP7M Then
                     File.Delete(NomeFileConPercorso)
                 End If
-                Return -1
+                Return True
             End Try
 
             'VERIFICHE GENERICHE FATTURE
@@ -438,17 +435,16 @@ Module ImapExamples
                 Dim NumFat = LeggiValoreElemento(FatturaXML, "DatiGenerali/DatiGeneraliDocumento/Numero")
                 Dim TD = LeggiValoreElemento(FatturaXML, "DatiGenerali/DatiGeneraliDocumento/TipoDocumento")
                 Dim TotFat = LeggiValoreElemento(FatturaXML, "DatiGenerali/DatiGeneraliDocumento/ImportoTotaleDocumento")
-                Dim PartitaIvaClicked = Trim(LeggiValoreElemento(FatturaXML, "CessionarioCommittente/DatiAnagrafici/IdFiscaleIVA/IdCodice"))
 
                 Dim FatturaPassivaTrattata As Boolean = True
 
-                If PartitaIvaClicked = PIVA Then 'Verifico che sia la fattura inerente alla Partita Iva della azienda in uso
+                If PartitaIvaCC = PIVA Then 'Verifico che sia la fattura inerente alla Partita Iva della azienda in uso
                     FatturaPassivaTrattata = True
                 ElseIf PartitaIva = PIVA Then
                     FatturaPassivaTrattata = False
                 Else
                     If IgnoraMessaggioFatturaNonNostra Then
-                        Return -1
+                        Return True
                     End If
 
                     Dim Risp1 As MsgBoxResult = MsgBox("File Fattura " & NomeFileConPercorso & " non è inerente alla Azienda in uso." & vbCrLf &
@@ -457,12 +453,12 @@ Module ImapExamples
                         File.Delete(NomeFileConPercorso)
                     End If
                     If Risp1 = MsgBoxResult.Yes Then
-                        Return -1
+                        Return True
                     ElseIf Risp1 = MsgBoxResult.No Then
                         IgnoraMessaggioFatturaNonNostra = True
-                        Return -1
+                        Return True
                     Else
-                        Return BootMode.Normal
+                        Return False
                     End If
                 End If
 
@@ -483,7 +479,7 @@ Module ImapExamples
                 Dim AppoNomeFileDB As String = Convert.ToString(Comando.ExecuteScalar)
                 If AppoNomeFileDB > "" And File.Exists(AppoNomeFileDB) Then
                     If IgnoraMessaggioFilePresente Then
-                        Return -1
+                        Return True
                     End If
 
                     Dim Risp As MsgBoxResult = MsgBox("File Fattura " & NomeFileConPercorso & " è già presente in archivio." & vbCrLf &
@@ -493,12 +489,12 @@ Module ImapExamples
                         File.Delete(NomeFileConPercorso)
                     End If
                     If Risp = MsgBoxResult.Yes Then
-                        Return (-1)
+                        Return True
                     ElseIf Risp = MsgBoxResult.No Then
                         IgnoraMessaggioFilePresente = True
-                        Return -1
+                        Return True
                     Else
-                        Return (BootMode.Normal)
+                        Return False
                     End If
                 End If
                 'Lettura Codice Univoco
@@ -510,7 +506,7 @@ Module ImapExamples
 
                 SqlCmd.CommandText = SQLstring
                 SqlCmd.Parameters.Clear()
-                SqlCmd.Parameters.AddWithValue("@piva", IIf(FatturaPassivaTrattata, PartitaIva, PartitaIvaClicked))
+                SqlCmd.Parameters.AddWithValue("@piva", IIf(FatturaPassivaTrattata, PartitaIva, PartitaIvaCC))
                 SqlCmd.Parameters.AddWithValue("@cliente", Not FatturaPassivaTrattata) 'Se passivo è Cli, se attivo è For
                 Dim ds As New DataSet
                 Dim da As New OleDbDataAdapter(SqlCmd)
@@ -529,7 +525,7 @@ Module ImapExamples
                                 WHERE (((ProvinceTab.Sigla)=@Sigla));"
                     Dim ComandoProv As New OleDbCommand(SQLstring, connessioneDB)
                     ComandoProv.Parameters.AddWithValue("@Sigla", IIf(FatturaPassivaTrattata, Provincia, ProvinciaCC))
-                    Dim Provid As Nullable(Of Long) = Convert.ToInt64(ComandoProv.ExecuteScalar)
+                    Dim Provid As Long = Convert.ToInt64(ComandoProv.ExecuteScalar)
                     Dim culture As New System.Globalization.CultureInfo("en-US")
                     If Provid > 0 Then
                     Else
@@ -543,7 +539,7 @@ Module ImapExamples
                                     @CAP, '" & IIf(FatturaPassivaTrattata, Comune, ComuneCC).Replace("'", "''") & "', @piva, @CliFor, 1, 1, 0, 0, False, '', 0, #" & Date.Now.ToString(culture) & "# )"
                     SqlCmd.Parameters.Clear()
                     SqlCmd.Parameters.AddWithValue("@CAP", IIf(FatturaPassivaTrattata, CAP, CAPCC))
-                    SqlCmd.Parameters.AddWithValue("@piva", IIf(FatturaPassivaTrattata, PartitaIva, PartitaIvaClicked))
+                    SqlCmd.Parameters.AddWithValue("@piva", IIf(FatturaPassivaTrattata, PartitaIva, PartitaIvaCC))
                     SqlCmd.Parameters.AddWithValue("@CliFor", IIf(FatturaPassivaTrattata, False, True))
 
                     SqlCmd.ExecuteNonQuery()
@@ -559,14 +555,14 @@ Module ImapExamples
 
                     SqlCmd.CommandText = "INSERT INTO EFatt 
                                         (UIDPec, PercorsoXML, DataFat, NumFat, TD, TotFat, RifIDCFEF, Esportata, Stato)
-                                         VALUES (" & 0 & ", @PercorsoXML, #" & DataFatt.ToString("d", Culture1) & "#, @NumFat, @TD,
+                                         VALUES (0, @PercorsoXML, #" & DataFatt.ToString("d", Culture1) & "#, @NumFat, @TD,
                                          @TotFat, " & IDCF & ", @Esportata, @Stato)"
                 Else
                     'Inserimento Record in Tabella EFatt
 
                     SqlCmd.CommandText = "INSERT INTO EFatt 
                                         (UIDPec, PercorsoXML, DataConsegna, DataFat, NumFat, TD, TotFat, RifIDCFEF, Esportata, Stato)
-                                         VALUES (" & 0 & ", @PercorsoXML, #" & DataAccoglienza.ToString("d", Culture1) & "#
+                                         VALUES (0, @PercorsoXML, #" & DataAccoglienza.ToString("d", Culture1) & "#
                              , #" & DataFatt.ToString("d", Culture1) & "#, @NumFat, @TD,
                                          @TotFat, " & IDCF & ", @Esportata, @Stato)"
                 End If
@@ -593,15 +589,15 @@ Module ImapExamples
                     If FileP7M Then
                         File.Delete(NomeFileConPercorso)
                     End If
-                    Return BootMode.Normal
+                    Return False
                 End If
             End If
             If FileP7M Then
                 File.Delete(NomeFileConPercorso)
             End If
-            Risposta = -1
+            Risposta = True
         Else
-            Risposta = -1
+            Risposta = True
         End If
         Return Risposta
     End Function
@@ -786,9 +782,9 @@ Module ImapExamples
                 If TotFat = "" Then
                     TotFat = "0"
                 End If
-                Dim PartitaIvaClicked = Trim(LeggiValoreElemento(FatturaXML, "CessionarioCommittente/DatiAnagrafici/IdFiscaleIVA/IdCodice"))
+                Dim PartitaIvaCC = Trim(LeggiValoreElemento(FatturaXML, "CessionarioCommittente/DatiAnagrafici/IdFiscaleIVA/IdCodice"))
 
-                If (PartitaIvaClicked = piva And Stato < 2) Or (Stato = 100) Then
+                If (PartitaIvaCC = piva And Stato < 2) Or (Stato = 100) Then
                     'Aggiungo/Verifico la presenza del fornitore nel Database
                     Dim SqlCmd As New OleDbCommand
                     If connessioneDB.State <> ConnectionState.Open Then
@@ -823,7 +819,7 @@ Module ImapExamples
                                 WHERE (((ProvinceTab.Sigla)=@Sigla));"
                         Dim ComandoProv As New OleDbCommand(SQLProv, connessioneDB)
                         ComandoProv.Parameters.AddWithValue("@Sigla", Provincia)
-                        Dim Provid As Nullable(Of Long) = Convert.ToInt64(ComandoProv.ExecuteScalar)
+                        Dim Provid As Long = Convert.ToInt64(ComandoProv.ExecuteScalar)
                         Dim culture As New System.Globalization.CultureInfo("en-US")
                         If Provid > 0 Then
                         Else
@@ -848,7 +844,7 @@ Module ImapExamples
                     SQLstring = "SELECT IDEF FROM EFatt WHERE PercorsoXML LIKE @NomeFile;"
                     Dim Comando As New OleDbCommand(SQLstring, connessioneDB)
                     Comando.Parameters.AddWithValue("@NomeFile", "%" & NomeCompletoFile & "%")
-                    Dim IDXML As Nullable(Of Long) = Convert.ToInt64(Comando.ExecuteScalar)
+                    Dim IDXML As Long = Convert.ToInt64(Comando.ExecuteScalar)
                     Dim Culture1 As New System.Globalization.CultureInfo("en-US")
                     Dim PercorsoCompletoFileDB As String = IIf(FileP7M, PercorsoCompletoFile & ".p7m", PercorsoCompletoFile)
 
@@ -876,7 +872,7 @@ Module ImapExamples
                     connessioneDB.Close()
                 Else
                     If MsgBox("Fattura : " & NomeFile & "non destinata alla Azienda in uso." & vbCrLf &
-                              "Destinata a: " & Denominazione & " c.f./P.Iva: " & PartitaIvaClicked &
+                              "Destinata a: " & Denominazione & " c.f./P.Iva: " & PartitaIvaCC &
                               "Premere OK per prossima Fattura, Annulla per interrompere l'operazione", MsgBoxStyle.Exclamation + MsgBoxStyle.OkCancel) = MsgBoxResult.Cancel Then
                         Return False
                     End If
@@ -975,9 +971,7 @@ Module ImapExamples
     Public Function TrovaEML(message As MimeMessage) As MessagePart
         For Each part In message.BodyParts
             If part.ContentType.MediaType = "message" Then
-                Dim NomeFile As String = part.ContentDisposition?.FileName
-                Dim parteMessaggio As MessagePart = part
-                Return parteMessaggio
+                Return part
 
             End If
         Next
