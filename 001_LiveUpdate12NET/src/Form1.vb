@@ -411,8 +411,6 @@ Public Class Form1
             End If
             If Dir(strPath_RT & "RTA12.MIK") <> "" Then
                 FileCopy(strPath_RT & "RTA12.MIK", strPath_RT & "RTA12.MOK")
-            End If
-            If Dir(strPath_RT & "RTA12.MIK") <> "" Then
                 File.Delete(strPath_RT & "RTA12.MIK")
             End If
             FileCopy(Path_ptr_RT12 & "RTA12.MIK", strPath_RT & "RTA12.MIK")
